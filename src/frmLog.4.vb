@@ -33,11 +33,11 @@ Partial Public Class frmLog
             Me.Text = "Single Module Data Viewer (Ver.05446)"
         End If
 
-        btnPrint.Image = New Bitmap(System.Windows.Forms.Application.StartupPath & "\bmp\btnPrint.gif")
-        btnReport.Image = New Bitmap(System.Windows.Forms.Application.StartupPath & "\bmp\btnPrint.gif")
-        btnSave.Image = New Bitmap(System.Windows.Forms.Application.StartupPath & "\bmp\btnSave.gif")
-        btnClipBoard.Image = New Bitmap(System.Windows.Forms.Application.StartupPath & "\bmp\btnClipBoard.gif")
-        btnImport.Image = New Bitmap(System.Windows.Forms.Application.StartupPath & "\bmp\btnDrive.gif")
+        btnPrint.Image = New Bitmap((System.Windows.Forms.Application.StartupPath & "\bmp\btnPrint.gif").Replace("\"c, IO.Path.DirectorySeparatorChar))
+        btnReport.Image = New Bitmap((System.Windows.Forms.Application.StartupPath & "\bmp\btnPrint.gif").Replace("\"c, IO.Path.DirectorySeparatorChar))
+        btnSave.Image = New Bitmap((System.Windows.Forms.Application.StartupPath & "\bmp\btnSave.gif").Replace("\"c, IO.Path.DirectorySeparatorChar))
+        btnClipBoard.Image = New Bitmap((System.Windows.Forms.Application.StartupPath & "\bmp\btnClipBoard.gif").Replace("\"c, IO.Path.DirectorySeparatorChar))
+        btnImport.Image = New Bitmap((System.Windows.Forms.Application.StartupPath & "\bmp\btnDrive.gif").Replace("\"c, IO.Path.DirectorySeparatorChar))
         ' The add order fixes the image indices used by RefreshHistoryTree and
         ' tvwHistory_AfterSelect (0, 1 and 18 to 22 for devices, 2 station, 3 user, 4 year-month,
         ' 7 calibration, 8 bump test). Add new images only at the end, or those numbers shift.
@@ -133,7 +133,7 @@ Partial Public Class frmLog
             btnReport.Enabled = False
             ClearHistoryDetail()
             ' issue 12608
-            db = New General.OleDbCon(g_LogDataLocation, "DB_PASSWORD_PLACEHOLDER", 1000, 10)
+            db = New General.OleDbCon(g_LogDataLocation, MDB_PASSWORD, 1000, 10)
 
             Dim oRs As OleDb.OleDbDataReader
             Dim TargetNode As TreeNode
@@ -290,6 +290,25 @@ Partial Public Class frmLog
 
     End Sub
 
+
+    '----------------------------------------------------
+    'PURPOSE : compact the log database and refresh the tree
+    '----------------------------------------------------
+    Private Sub RefreshDb()
+        Dim msg As String
+        Try
+            g_ClsOther.CompactMDB(g_LogDataLocation, MDB_PASSWORD)
+
+            m_DoNotExec = True
+            RefreshHistoryTree()
+            m_DoNotExec = False
+
+        Catch exp As Exception
+            g_AppLog.WriteLine(General.AppLog.EnumLogMode.RELEASE, exp.Message & vbCrLf & exp.StackTrace)
+            msg = g_ClsAppMessage.GetMessage("Message000")
+            MessageBox.Show(msg, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End Try
+    End Sub
 
     '----------------------------------------------------
     'PURPOSE : slect tree event

@@ -44,7 +44,7 @@ Partial Public Class frmLog
         Conn = Nothing
         Try
             '****Connect database
-            Conn = New General.OleDbCon(g_LogDataLocation, "<LOG_DB_PASSWORD>", 1000, 10)
+            Conn = New General.OleDbCon(g_LogDataLocation, MDB_PASSWORD, 1000, 10)
             Dim strSql As String
             '****Selected criteria date created
             strSql = "SELECT DISTINCT"
@@ -242,7 +242,7 @@ Partial Public Class frmLog
         Conn = Nothing
         Try
             '****DB connect
-            Conn = New General.OleDbCon(g_LogDataLocation, "<LOG_DB_PASSWORD>", 1000, 10)
+            Conn = New General.OleDbCon(g_LogDataLocation, MDB_PASSWORD, 1000, 10)
 
             '****SQL statement made
             Dim strSql As String

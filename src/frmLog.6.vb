@@ -31,7 +31,7 @@ Partial Public Class frmLog
             End If
             ' The current sorter must already be a Comparer, and each click flips that column's
             ' stored order. Column 0 sorts as decimal and column 5 as date.
-            sender.ListViewItemSorter = m_Comp.Sorter(e.Column, Not CType(sender.ListViewItemSorter, Comparer).Order(e.Column), sort) 'Sort
+            sender.ListViewItemSorter = m_Comp.Sorter(e.Column, Not CType(sender.ListViewItemSorter, Comparer).SortKind(e.Column), sort) 'Sort
             sender.Sort()
             sender.EndUpdate()
         Catch ex As Exception
@@ -371,7 +371,7 @@ Partial Public Class frmLog
             Dim CalipationTestSpan As String = ""
             Dim HistoryCondition As String = ""
 
-            con = New OleDbCon(g_LogDataLocation, "<db-password>", 1000, 10)
+            con = New OleDbCon(g_LogDataLocation, MDB_PASSWORD, 1000, 10)
             ' Tree path segments are consumed in the fixed order serial, station, user, counting
             ' only checked boxes. For example, "123\ST1" with serial and station checked gives
             ' SERIALNO = '123' AND STATIONID = 'ST1'.

@@ -558,6 +558,13 @@ Partial Public Class frmLog
         Finally
         End Try
     End Sub
+
+    Private Sub mniChangePassword_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mniChangePasswordTree.Click, mniChangePasswordList.Click
+        ' frmChangePassword sets g_Setting.Password itself; frmLog_Closed writes it to the ini.
+        Dim frm As New frmChangePassword
+        frm.ShowDialog()
+        frm.Dispose()
+    End Sub
 #End Region
 
 End Class

@@ -182,7 +182,7 @@ Partial Public Class frmLog
 
             End If
 
-            cnn = New OleDbCon(g_LogDataLocation, "YOUR_LOG_DB_PASSWORD", 1000, 10)
+            cnn = New OleDbCon(g_LogDataLocation, MDB_PASSWORD, 1000, 10)
             ' All deletes share one transaction; if anything throws, CommitTrans is skipped and
             ' Finally only disconnects.
             cnn.BeginTrans()
@@ -635,6 +635,47 @@ Partial Public Class frmLog
         LineCount = LineCount + 4
 
         DrawReportHeader(LineCount, e)
+
+    End Sub
+
+    '/// 明細の印刷 ///
+    Private Sub DrawReportHeader(ByVal LineCount As Integer, ByVal e As PrintPageEventArgs)
+
+        ' Draws the rest of MakeLogStream's lines, one row each from LineCount down: the
+        ' Item/Value heading, the date, serial, station and user rows, the gas table's column
+        ' header and its detail rows. Fields split on the comma go into columns of a seventh of
+        ' the page width; the two heading rows are bold and underlined.
+        Dim printFont_H As New Font(SystemInformation.MenuFont.Name, 11, FontStyle.Bold)
+        Dim printFont_D As New Font(SystemInformation.MenuFont.Name, 11, FontStyle.Regular)
+        Dim mybrush As New SolidBrush(Color.Black)
+        Dim pn As New Pen(Color.Black, 1)
+        Dim yPos As Integer = printFont_D.GetHeight(e.Graphics) + 2
+        Dim nFldWidth As Integer = e.MarginBounds.Width / 7
+        Dim nRow As Integer = 0
+        Dim nYPos, idx As Integer
+        Dim fields() As String
+        Dim fnt As Font
+        Dim sLine As String = m_SRforPrint.ReadLine
+
+        Do Until sLine Is Nothing
+            fields = Split(sLine, ",")
+            nYPos = e.MarginBounds.Top + (LineCount * yPos)
+            ' Row 0 is the Item/Value heading, row 5 the gas table's column header.
+            If nRow = 0 Or nRow = 5 Then
+                fnt = printFont_H
+                e.Graphics.DrawLine(pn, e.MarginBounds.Left, nYPos + yPos, e.MarginBounds.Right, nYPos + yPos)
+            Else
+                fnt = printFont_D
+            End If
+            For idx = 0 To fields.Length - 1
+                e.Graphics.DrawString(fields(idx), fnt, mybrush, e.MarginBounds.Left + idx * nFldWidth, nYPos)
+            Next
+            ' A blank row sets the gas table apart from the user row.
+            If nRow = 4 Then LineCount = LineCount + 1
+            LineCount = LineCount + 1
+            nRow = nRow + 1
+            sLine = m_SRforPrint.ReadLine
+        Loop
 
     End Sub
 

@@ -328,7 +328,7 @@ ErrHandle:
         Dim objConn As OleDbCon = Nothing
         Try
             '開啟資料庫連結
-            objConn = New OleDbCon(g_LogDataLocation, "<DB_PASSWORD>", 1000, 10)
+            objConn = New OleDbCon(g_LogDataLocation, MDB_PASSWORD, 1000, 10)
             objConn.BeginTrans()
 
             Dim SqlOp As String    'SQL 運算字串

@@ -55,7 +55,7 @@ Public Class Other
         If Not System.IO.File.Exists(fileName) Then Exit Sub
 
         ' Load Bitmap from file
-        bm = New Bitmap(fileName)
+        bm = New Bitmap(fileName.Replace("\"c, IO.Path.DirectorySeparatorChar))
         ' Add Bitmap to the Imagelist
         imgList.Images.Add(bm)
     End Sub
