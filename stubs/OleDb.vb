@@ -98,11 +98,15 @@ Namespace Global.System.Data.OleDb
         ''' </summary>
         Public Function GetOleDbSchemaTable(ByVal schema As Guid, ByVal restrictions As Object()) As DataTable
             Dim table As New DataTable()
+            For Each name As String In {"TABLE_CATALOG", "TABLE_SCHEMA", "TABLE_NAME", "COLUMN_NAME"}
+                table.Columns.Add(name)
+            Next
             Using cmd As SqliteCommand = Inner.CreateCommand()
-                cmd.CommandText = "SELECT NULL AS TABLE_CATALOG, NULL AS TABLE_SCHEMA, m.name AS TABLE_NAME, p.name AS COLUMN_NAME" &
-                    " FROM sqlite_master m, pragma_table_info(m.name) p WHERE m.type = 'table'"
+                cmd.CommandText = "SELECT m.name, p.name FROM sqlite_master m, pragma_table_info(m.name) p WHERE m.type = 'table'"
                 Using reader As SqliteDataReader = cmd.ExecuteReader()
-                    table.Load(reader)
+                    While reader.Read()
+                        table.Rows.Add(Nothing, Nothing, reader.GetString(0), reader.GetString(1))
+                    End While
                 End Using
             End Using
             Return table

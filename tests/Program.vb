@@ -1,0 +1,201 @@
+Imports System.Reflection
+Imports System.Threading
+Imports SMUSBVIEW.General
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Runs the program as a user does: Main on one UI thread that every test shares (its
+''' single-instance mutex belongs to that thread), with a timer that answers the dialogs the
+''' program opens and runs the test's body once the main window is up, then closes it.
+''' </summary>
+Public Module Program
+    Public ReadOnly Folder As String = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c)
+    Private ReadOnly Work As New System.Collections.Concurrent.BlockingCollection(Of Action)
+    Private ReadOnly UiThread As Thread = StartUi()
+
+    ''' <summary>The dialogs that came up in the last Run: a message box's text, else the form's name.</summary>
+    Public ReadOnly Dialogs As New List(Of String)
+    Private m_Answers As New Queue(Of Action(Of Form))
+    Private ReadOnly m_Answered As New HashSet(Of Form)
+
+    Private Function StartUi() As Thread
+        Dim t As New Thread(Sub()
+                                For Each job As Action In Work.GetConsumingEnumerable()
+                                    job()
+                                Next
+                            End Sub)
+        t.SetApartmentState(ApartmentState.STA)
+        t.IsBackground = True
+        t.Start()
+        Return t
+    End Function
+
+    Private Sub OnUi(ByVal job As Action)
+        Dim failure As Exception = Nothing
+        Dim done As New ManualResetEventSlim()
+        Work.Add(Sub()
+                     Try
+                         job()
+                     Catch ex As Exception
+                         failure = ex
+                     Finally
+                         done.Set()
+                     End Try
+                 End Sub)
+        If Not done.Wait(30000) Then Throw New TimeoutException("The program did not finish.")
+        If failure IsNot Nothing Then Throw New Exception(failure.ToString(), failure)
+    End Sub
+
+    ''' <summary>
+    ''' Deletes what the program keeps beside its exe, so that the next start is a first one.
+    ''' </summary>
+    Public Sub Fresh()
+        For Each name As String In {"SMUSBVIEW.ini", "SMUSBVIEWLog.mdb", "SMUSBVIEWLog.mdb.old"}
+            File.Delete(Path.Combine(Folder, name))
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Starts the program (mdlSMUSBVIEW.Main). Each dialog it opens takes the next answer, or,
+    ''' when none is left, OK for a message box and Cancel for a form. When the main window is up,
+    ''' body runs in it; then the window is closed as a user closes it. Returns whether it ran.
+    ''' </summary>
+    Public Function Run(ByVal body As Action(Of frmLog), ByVal ParamArray answers() As Action(Of Form)) As Boolean
+        m_Started = False
+        OnUi(Sub()
+                 Dialogs.Clear()
+                 m_Answers = New Queue(Of Action(Of Form))(answers)
+                 m_Body = body
+                 m_Failure = Nothing
+                 g_MainForm = Nothing
+                 Using Watch()
+                     mdlSMUSBVIEW.Main()
+                 End Using
+                 If m_Failure IsNot Nothing Then Throw New Exception(m_Failure.ToString(), m_Failure)
+             End Sub)
+        Return m_Started
+    End Function
+
+    Private m_Started As Boolean
+    Private m_Body As Action(Of frmLog)
+    Private m_Failure As Exception
+
+    ''' <summary>
+    ''' A timer that answers the next dialog, or runs the body once the main window is up. Mono
+    ''' does not raise a timer's Tick again while it runs, so each tick watches what it opens
+    ''' with a timer of its own.
+    ''' </summary>
+    Private Function Watch() As System.Windows.Forms.Timer
+        Dim timer As New System.Windows.Forms.Timer With {.Interval = 50}
+        AddHandler timer.Tick,
+            Sub()
+                Dim dialog As Form = OpenDialog()
+                If dialog IsNot Nothing Then
+                    Using Watch()
+                        Answer(dialog)
+                    End Using
+                ElseIf Not m_Started AndAlso g_MainForm IsNot Nothing AndAlso g_MainForm.Visible Then
+                    m_Started = True
+                    Using Watch()
+                        Try
+                            If m_Body IsNot Nothing Then m_Body(g_MainForm)
+                        Catch ex As Exception
+                            m_Failure = ex
+                        End Try
+                        If g_MainForm.Visible Then g_MainForm.Close()
+                    End Using
+                End If
+            End Sub
+        timer.Start()
+        Return timer
+    End Function
+
+    Private Function OpenDialog() As Form
+        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
+            If f.Modal AndAlso f.Visible AndAlso f IsNot g_MainForm AndAlso Not m_Answered.Contains(f) Then Return f
+        Next
+        Return Nothing
+    End Function
+
+    Private Sub Answer(ByVal dialog As Form)
+        m_Answered.Add(dialog)
+        Dim text As Object = dialog.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(dialog)
+        Dialogs.Add(If(text, dialog.Name))
+        If m_Answers.Count > 0 Then
+            m_Answers.Dequeue()(dialog)
+        Else
+            dialog.DialogResult = If(text Is Nothing, DialogResult.Cancel, DialogResult.OK)
+        End If
+    End Sub
+
+    ''' <summary>An answer that closes the dialog with the given result.</summary>
+    Public Function Press(ByVal result As DialogResult) As Action(Of Form)
+        Return Sub(f) f.DialogResult = result
+    End Function
+
+    ''' <summary>An answer that types the text into the dialog's box and clicks its OK button.</summary>
+    Public Function Type(ByVal text As String) As Action(Of Form)
+        Return Sub(f)
+                   f.Controls.Find("txtPassword", True)(0).Text = text
+                   CType(f.AcceptButton, Button).PerformClick()
+               End Sub
+    End Function
+
+    Public Function Message(ByVal name As String) As String
+        Return g_ClsAppMessage.GetMessage(name)
+    End Function
+
+    ''' <summary>Raises a control's event the way a user's action does, through its protected On... method.</summary>
+    Public Sub Raise(ByVal target As Control, ByVal onEvent As String, ByVal e As EventArgs)
+        target.GetType().GetMethod(onEvent, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {e.GetType()}, Nothing).Invoke(target, {e})
+    End Sub
+
+    Public Sub PressKey(ByVal target As Control, ByVal key As Keys)
+        Raise(target, "OnKeyDown", New KeyEventArgs(key))
+    End Sub
+
+    ''' <summary>The node at a path of node texts, such as "S1\CALIBRATION\2020/05".</summary>
+    Public Function Node(ByVal f As frmLog, ByVal fullPath As String) As TreeNode
+        Dim nodes As TreeNodeCollection = f.tvwHistory.Nodes
+        Dim found As TreeNode = Nothing
+        For Each part As String In fullPath.Split("\"c)
+            found = nodes.Cast(Of TreeNode)().First(Function(n) n.Text = part)
+            nodes = found.Nodes
+        Next
+        Return found
+    End Function
+
+    ''' <summary>Every node path of the tree, depth first.</summary>
+    Public Function Paths(ByVal f As frmLog) As String()
+        Dim all As New List(Of String)
+        Dim walk As Action(Of TreeNodeCollection) = Nothing
+        walk = Sub(nodes)
+                   For Each n As TreeNode In nodes
+                       all.Add(n.FullPath)
+                       walk(n.Nodes)
+                   Next
+               End Sub
+        walk(f.tvwHistory.Nodes)
+        Return all.ToArray()
+    End Function
+
+    ''' <summary>The texts of a list's rows, each row's cells joined by "|".</summary>
+    Public Function Rows(ByVal list As ListView) As String()
+        Return list.Items.Cast(Of ListViewItem)().Select(Function(i) String.Join("|", i.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(s) s.Text))).ToArray()
+    End Function
+
+    ''' <summary>One value of the log database, through the program's own OleDbCon.</summary>
+    Public Function Scalar(ByVal sql As String) As Object
+        Dim con As New OleDbCon(g_LogDataLocation, MDB_PASSWORD, 1000, 10)
+        Try
+            Return con.SelectSqlScalar(sql)
+        Finally
+            con.Disconnect()
+        End Try
+    End Function
+
+    Public Function Count(Optional ByVal where As String = "") As Integer
+        Return CInt(Scalar("SELECT COUNT(*) FROM USB " & where))
+    End Function
+End Module
