@@ -5,45 +5,36 @@ Imports SMUSBVIEW.General
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' Runs the program as a user does: Main on one UI thread that every test shares (its
-''' single-instance mutex belongs to that thread), with a timer that answers the dialogs the
-''' program opens and runs the test's body once the main window is up, then closes it.
+''' Runs the program as a user does: Main on a UI thread, with a timer that answers the dialogs
+''' the program opens and runs the test's body once the main window is up, then closes it.
 ''' </summary>
 Public Module Program
     Public ReadOnly Folder As String = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c)
-    Private ReadOnly Work As New System.Collections.Concurrent.BlockingCollection(Of Action)
-    Private ReadOnly UiThread As Thread = StartUi()
 
     ''' <summary>The dialogs that came up in the last Run: a message box's text, else the form's name.</summary>
     Public ReadOnly Dialogs As New List(Of String)
-    Private m_Answers As New Queue(Of Action(Of Form))
+    Private m_Answers As New Queue(Of Reply)
     Private ReadOnly m_Answered As New HashSet(Of Form)
 
-    Private Function StartUi() As Thread
-        Dim t As New Thread(Sub()
-                                For Each job As Action In Work.GetConsumingEnumerable()
-                                    job()
-                                Next
-                            End Sub)
-        t.SetApartmentState(ApartmentState.STA)
-        t.IsBackground = True
-        t.Start()
-        Return t
-    End Function
-
+    ''' <summary>
+    ''' Runs the job on a new UI thread, as Main runs on the program's own main thread: it names
+    ''' the thread and takes the single-instance mutex, which is free again once the ended run's
+    ''' Mutex is collected.
+    ''' </summary>
     Private Sub OnUi(ByVal job As Action)
+        GC.Collect()
+        GC.WaitForPendingFinalizers()
         Dim failure As Exception = Nothing
-        Dim done As New ManualResetEventSlim()
-        Work.Add(Sub()
-                     Try
-                         job()
-                     Catch ex As Exception
-                         failure = ex
-                     Finally
-                         done.Set()
-                     End Try
-                 End Sub)
-        If Not done.Wait(30000) Then Throw New TimeoutException("The program did not finish.")
+        Dim ui As New Thread(Sub()
+                                 Try
+                                     job()
+                                 Catch ex As Exception
+                                     failure = ex
+                                 End Try
+                             End Sub)
+        ui.SetApartmentState(ApartmentState.STA)
+        ui.Start()
+        If Not ui.Join(120000) Then Throw New TimeoutException("The program did not finish.")
         If failure IsNot Nothing Then Throw New Exception(failure.ToString(), failure)
     End Sub
 
@@ -57,15 +48,28 @@ Public Module Program
     End Sub
 
     ''' <summary>
-    ''' Starts the program (mdlSMUSBVIEW.Main). Each dialog it opens takes the next answer, or,
-    ''' when none is left, OK for a message box and Cancel for a form. When the main window is up,
-    ''' body runs in it; then the window is closed as a user closes it. Returns whether it ran.
+    ''' An answer to a dialog: to a message box, or to one of the program's forms.
     ''' </summary>
-    Public Function Run(ByVal body As Action(Of frmLog), ByVal ParamArray answers() As Action(Of Form)) As Boolean
+    Public Class Reply
+        Public ReadOnly ForMessageBox As Boolean
+        Public ReadOnly Act As Action(Of Form)
+        Public Sub New(ByVal forMessageBox As Boolean, ByVal act As Action(Of Form))
+            Me.ForMessageBox = forMessageBox
+            Me.Act = act
+        End Sub
+    End Class
+
+    ''' <summary>
+    ''' Starts the program (mdlSMUSBVIEW.Main). A dialog it opens takes the next answer when that
+    ''' is for its kind (message box or form), else OK for a message box and Cancel for a form; a
+    ''' form that an answer leaves open takes the next one too. When the main window is up, body
+    ''' runs in it; then the window is closed as a user closes it. Returns whether body ran.
+    ''' </summary>
+    Public Function Run(ByVal body As Action(Of frmLog), ByVal ParamArray answers() As Reply) As Boolean
         m_Started = False
         OnUi(Sub()
                  Dialogs.Clear()
-                 m_Answers = New Queue(Of Action(Of Form))(answers)
+                 m_Answers = New Queue(Of Reply)(answers)
                  m_Body = body
                  m_Failure = Nothing
                  g_MainForm = Nothing
@@ -93,7 +97,7 @@ Public Module Program
                 Dim dialog As Form = OpenDialog()
                 If dialog IsNot Nothing Then
                     Using Watch()
-                        Answer(dialog)
+                        AnswerDialog(dialog)
                     End Using
                 ElseIf Not m_Started AndAlso g_MainForm IsNot Nothing AndAlso g_MainForm.Visible Then
                     m_Started = True
@@ -118,28 +122,43 @@ Public Module Program
         Return Nothing
     End Function
 
-    Private Sub Answer(ByVal dialog As Form)
+    Private Sub AnswerDialog(ByVal dialog As Form)
         m_Answered.Add(dialog)
         Dim text As Object = dialog.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(dialog)
         Dialogs.Add(If(text, dialog.Name))
-        If m_Answers.Count > 0 Then
-            m_Answers.Dequeue()(dialog)
+        If m_Answers.Count > 0 AndAlso m_Answers.Peek().ForMessageBox = (text IsNot Nothing) Then
+            m_Answers.Dequeue().Act(dialog)
+            If dialog.DialogResult = DialogResult.None Then m_Answered.Remove(dialog)
         Else
             dialog.DialogResult = If(text Is Nothing, DialogResult.Cancel, DialogResult.OK)
         End If
     End Sub
 
-    ''' <summary>An answer that closes the dialog with the given result.</summary>
-    Public Function Press(ByVal result As DialogResult) As Action(Of Form)
-        Return Sub(f) f.DialogResult = result
+    ''' <summary>Answers a message box with the given button.</summary>
+    Public Function Press(ByVal result As DialogResult) As Reply
+        Return New Reply(True, Sub(f) f.DialogResult = result)
     End Function
 
-    ''' <summary>An answer that types the text into the dialog's box and clicks its OK button.</summary>
-    Public Function Type(ByVal text As String) As Action(Of Form)
-        Return Sub(f)
-                   f.Controls.Find("txtPassword", True)(0).Text = text
-                   CType(f.AcceptButton, Button).PerformClick()
-               End Sub
+    ''' <summary>Answers a form with its own code.</summary>
+    Public Function Answer(ByVal act As Action(Of Form)) As Reply
+        Return New Reply(False, act)
+    End Function
+
+    ''' <summary>Clicks the form's OK button.</summary>
+    Public Function Accept() As Reply
+        Return Answer(Sub(f) CType(f.AcceptButton, Button).PerformClick())
+    End Function
+
+    Public Function CancelForm() As Reply
+        Return Answer(Sub(f) f.DialogResult = DialogResult.Cancel)
+    End Function
+
+    ''' <summary>Types the text into the form's password box and clicks its OK button.</summary>
+    Public Function Type(ByVal text As String) As Reply
+        Return Answer(Sub(f)
+                          f.Controls.Find("txtPassword", True)(0).Text = text
+                          CType(f.AcceptButton, Button).PerformClick()
+                      End Sub)
     End Function
 
     Public Function Message(ByVal name As String) As String
