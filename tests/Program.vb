@@ -76,6 +76,12 @@ Public Module Program
                  Using Watch()
                      mdlSMUSBVIEW.Main()
                  End Using
+                 ' The program leaves its forms to the finalizer, which would lay them out after GDI+ has
+                 ' shut down at the runner's exit.
+                 For Each f As Form In m_Answered.Concat({g_MainForm}).Where(Function(x) x IsNot Nothing)
+                     f.Dispose()
+                 Next
+                 m_Answered.Clear()
                  If m_Failure IsNot Nothing Then Throw New Exception(m_Failure.ToString(), m_Failure)
              End Sub)
         Return m_Started
