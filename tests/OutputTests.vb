@@ -5,7 +5,7 @@ Imports System.Threading
 ''' The prints go to the CUPS-PDF printer, which writes each job as a PDF into ~/PDF.
 ''' </summary>
 Public Class OutputTests
-    Private ReadOnly PdfFolder As String = Path.Combine(Environment.GetEnvironmentVariable("HOME"), "PDF")
+    Private ReadOnly PdfFolder As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF")
     Private Const Title As String = "S1   CALIBRATION   2020/05"
 
     ''' <summary>Two calibrations of S1 in May 2020 and a bump test; the May node selected.</summary>
