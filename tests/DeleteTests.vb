@@ -1,19 +1,17 @@
-Imports SMUSBVIEW.General
-
 ''' <summary>Jobs 14 and 15: Delete from the tree and Delete from the list, behind the password.</summary>
 Public Class DeleteTests
     Private Const Password As String = "ABCDE"
 
     Private Function Serials() As String
-        Dim con As New OleDbCon(g_LogDataLocation, MDB_PASSWORD, 1000, 10)
-        Dim reader = con.SelectSql("SELECT SERIALNO, ITEM, TIMEDATE FROM USB ORDER BY SERIALNO, TIMEDATE")
-        Dim rows As New List(Of String)
-        While reader.Read()
-            rows.Add(reader.GetValue(0) & " " & Left(reader.GetValue(1), 3) & " " & Format(reader.GetValue(2), "MM/dd"))
-        End While
-        reader.Close()
-        con.Disconnect()
-        Return String.Join(", ", rows)
+        Return Database(Function(con)
+                            Dim reader = con.SelectSql("SELECT SERIALNO, ITEM, TIMEDATE FROM USB ORDER BY SERIALNO, TIMEDATE")
+                            Dim rows As New List(Of String)
+                            While reader.Read()
+                                rows.Add(reader.GetValue(0) & " " & Left(reader.GetValue(1), 3) & " " & Format(reader.GetValue(2), "MM/dd"))
+                            End While
+                            reader.Close()
+                            Return String.Join(", ", rows)
+                        End Function)
     End Function
 
     <Fact>
@@ -37,9 +35,7 @@ Public Class DeleteTests
                 selected = f.tvwHistory.SelectedNode.FullPath
 
                 ' A node whose rows are gone since the tree was built: nothing to delete.
-                Dim con As New OleDbCon(g_LogDataLocation, MDB_PASSWORD, 1000, 10)
-                con.ExecuteSql("DELETE FROM USB WHERE SERIALNO = 'S2'")
-                con.Disconnect()
+                Database(Function(con) con.ExecuteSql("DELETE FROM USB WHERE SERIALNO = 'S2'"))
                 f.tvwHistory.SelectedNode = Node(f, "S2")
                 f.mniDeleteTree.PerformClick()
             End Sub, Type("wrong"), CancelForm(), Type(Password), Press(DialogResult.Cancel), Type(Password), Type(Password))

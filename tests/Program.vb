@@ -210,14 +210,18 @@ Public Module Program
         Return list.Items.Cast(Of ListViewItem)().Select(Function(i) String.Join("|", i.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(s) s.Text))).ToArray()
     End Function
 
-    ''' <summary>One value of the log database, through the program's own OleDbCon.</summary>
-    Public Function Scalar(ByVal sql As String) As Object
+    ''' <summary>Uses the log database through the program's own OleDbCon, then disconnects.</summary>
+    Public Function Database(Of T)(ByVal use As Func(Of OleDbCon, T)) As T
         Dim con As New OleDbCon(g_LogDataLocation, MDB_PASSWORD, 1000, 10)
         Try
-            Return con.SelectSqlScalar(sql)
+            Return use(con)
         Finally
             con.Disconnect()
         End Try
+    End Function
+
+    Public Function Scalar(ByVal sql As String) As Object
+        Return Database(Function(con) con.SelectSqlScalar(sql))
     End Function
 
     Public Function Count(Optional ByVal where As String = "") As Integer

@@ -1,17 +1,10 @@
-Imports SMUSBVIEW.General
-
 ''' <summary>Job 1, Start (mdlSMUSBVIEW.Main).</summary>
 Public Class StartTests
     Private ReadOnly Ini As String = Path.Combine(Program.Folder, "SMUSBVIEW.ini")
     Private ReadOnly LogFile As String = Path.Combine(Program.Folder, "log", "SMUSBVIEW.log")
 
     Private Function TableState() As Integer
-        Dim con As New OleDbCon(g_LogDataLocation, MDB_PASSWORD, 1000, 10)
-        Try
-            Return con.chkTable("GASNAME6", "USB")
-        Finally
-            con.Disconnect()
-        End Try
+        Return Database(Function(con) con.chkTable("GASNAME6", "USB"))
     End Function
 
     <Fact>
@@ -39,11 +32,7 @@ Public Class StartTests
     Public Sub LaterStartAddsTheSixthGasToAnOldDatabase()
         Fresh()
         Run(Nothing)
-        Dim con As New OleDbCon(g_LogDataLocation, MDB_PASSWORD, 1000, 10)
-        For Each column As String In {"GASNAME6", "CONCENTRATION6", "BUMP_BEFORE6", "RESULT6"}
-            con.DDL("ALTER TABLE USB DROP COLUMN " & column)
-        Next
-        con.Disconnect()
+        Database(Function(con) {"GASNAME6", "CONCENTRATION6", "BUMP_BEFORE6", "RESULT6"}.Select(Function(column) con.DDL("ALTER TABLE USB DROP COLUMN " & column)).ToArray())
         Assert.Equal(-1, TableState())
 
         Dim state As Integer
