@@ -78,11 +78,14 @@ Public Class Setting
     End Sub
 	
     Public Function Clone() As Setting
-        Dim new_Setting As New Setting(g_Setting.IniFileName)
-        new_Setting.Printer = g_Setting.Printer
-        new_Setting.Font = g_Setting.Font
-        new_Setting.frmLog_rdbType = g_Setting.frmLog_rdbType
-        new_Setting.Password = g_Setting.Password
+        Dim new_Setting As New Setting(Me.IniFileName)
+        new_Setting.Printer = Me.Printer
+        new_Setting.Font = Me.Font
+        new_Setting.frmLog_chkSerialNo = Me.frmLog_chkSerialNo
+        new_Setting.frmLog_chkStationID = Me.frmLog_chkStationID
+        new_Setting.frmLog_chkUserID = Me.frmLog_chkUserID
+        new_Setting.frmLog_rdbType = Me.frmLog_rdbType
+        new_Setting.Password = Me.Password
         Return new_Setting
     End Function
 	

@@ -19,7 +19,7 @@ Public Class frmPrint
     End Sub
 
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
-        ' Clone does not carry the grouping settings, so g_Setting itself is kept.
+        ' Only the printer and the font are edited here, so only they are copied back.
         g_Setting.Printer = m_Setting.Printer
         g_Setting.Font = m_Setting.Font
         Me.DialogResult = DialogResult.OK

@@ -372,7 +372,8 @@ ErrHandle:
                 SqlOp &= "'" & SqlText(Sno) & "',"
                 SqlOp &= "'" & SqlText(sid) & "',"
                 SqlOp &= "'" & SqlText(uid) & "',"
-                SqlOp &= "#" & Td & "#,"
+                ' The same normalized date as the lookup above, so a stored record is found again.
+                SqlOp &= "#" & Format(CDate(Td), "s").Replace("T", " ") & "#,"
                 SqlOp &= "'" & SqlText(It) & "',"
                 ' arrGas sets the count; arrcon, arrbump and arrres must have at least as many
                 ' entries, and six fill the six column groups.
@@ -391,7 +392,7 @@ ErrHandle:
         Catch ex As Exception
             g_AppLog.WriteLine(General.AppLog.EnumLogMode.RELEASE, ex.Message + vbCrLf & ex.StackTrace)
             ' The error is logged and not rethrown, so ReadLog goes on with the next record.
-            objConn.RollbackTrans()
+            If Not objConn Is Nothing Then objConn.RollbackTrans()
 
             ' SQL Statement execution error.
         Finally

@@ -133,7 +133,14 @@ Public Module mdlSMUSBVIEW
             g_MainForm = New frmLog()
             g_MainForm.ShowDialog()
         Catch ex As Exception
-            g_AppLog.WriteLine(AppLog.EnumLogMode.RELEASE, ex.Message & vbCrLf & ex.StackTrace)
+            ' An error before the log or the messages are set up, such as an uncreatable log
+            ' folder, finds them Nothing.
+            If g_AppLog IsNot Nothing Then
+                g_AppLog.WriteLine(AppLog.EnumLogMode.RELEASE, ex.Message & vbCrLf & ex.StackTrace)
+            End If
+            If g_ClsAppMessage Is Nothing Then
+                g_ClsAppMessage = New AppMessage
+            End If
             msg = g_ClsAppMessage.GetMessage("Message000")
             MessageBox.Show(msg, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally

@@ -134,8 +134,11 @@ Public Class OutputTests
         Fresh()
         Dim before As String() = Pdfs()
         Dim printers As New List(Of String)
+        Dim grouping As Boolean() = Nothing
         Run(Sub(f)
                 SelectMonth(f)
+                g_Setting.frmLog_chkStationID = True
+                g_Setting.frmLog_chkUserID = True
                 printers.Add(g_Setting.Printer)
                 f.btnPrint.PerformClick()
                 printers.Add(g_Setting.Printer)
@@ -143,10 +146,14 @@ Public Class OutputTests
                 printers.Add(g_Setting.Printer)
             End Sub, CancelForm(), Answer(Sub(d)
                                               Dim grid As PropertyGrid = CType(d.Controls.Find("pgdSetting", True)(0), PropertyGrid)
-                                              CType(grid.SelectedObject, Setting).Printer = "PDF"
+                                              Dim copy As Setting = CType(grid.SelectedObject, Setting)
+                                              grouping = {copy.frmLog_chkSerialNo, copy.frmLog_chkStationID, copy.frmLog_chkUserID}
+                                              copy.Printer = "PDF"
                                               CType(d.AcceptButton, Button).PerformClick()
                                           End Sub))
         Assert.Equal({"", "", "PDF"}, printers.ToArray())
+        ' The dialog edits a copy of the settings that keeps the grouping too.
+        Assert.Equal({True, True, True}, grouping)
         Assert.Single(Printed(before, 1))
     End Sub
 End Class

@@ -49,6 +49,23 @@ Public Class StartTests
         Assert.Equal({Message("Message002")}, Dialogs.ToArray())
     End Sub
 
+    ''' <summary>An error before the log and the messages are ready, in a fresh process.</summary>
+    <Fact>
+    Public Sub AnErrorBeforeTheLogIsOpenShowsMessage000()
+        Fresh()
+        Dim logFolder As String = Path.GetDirectoryName(LogFile)
+        If Directory.Exists(logFolder) Then Directory.Delete(logFolder, True)
+        File.WriteAllText(logFolder, "a file where the log folder goes")
+        g_AppLog = Nothing
+        g_ClsAppMessage = Nothing
+        Try
+            Assert.False(Run(Nothing))
+        Finally
+            File.Delete(logFolder)
+        End Try
+        Assert.Equal({Message("Message000")}, Dialogs.ToArray())
+    End Sub
+
     ''' <summary>The switches, as the program is started from a shell.</summary>
     <Fact>
     Public Sub SwitchesSetTheLogMode()

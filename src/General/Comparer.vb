@@ -60,39 +60,39 @@ Public Class Comparer : Implements IComparer
     End Property
 
     Protected Function Compare(ByVal x As Object, ByVal y As Object) As Integer
-        ' If either item lacks the column, sorting falls back to column 0, and Col stays 0 for all
-        ' later comparisons.
+        ' If either item lacks the column, this comparison falls back to column 0; Col is kept.
+        Dim col As Integer = m_intCol
         If CType(x, ListViewItem).SubItems.Count > m_intCol And CType(y, ListViewItem).SubItems.Count > m_intCol Then
         Else
-            m_intCol = 0
+            col = 0
         End If
         If m_SortType = SortType.ByDecimal Then
             If m_enmSort = SortOrder.Ascending Then
                 ' Subitem text is converted with the current culture; empty or non-numeric text
                 ' throws InvalidCastException.
-                Return Decimal.Compare(CType(CType(x, ListViewItem).SubItems(m_intCol).Text, Decimal), _
-                CType(CType(y, ListViewItem).SubItems(m_intCol).Text, Decimal))
+                Return Decimal.Compare(CType(CType(x, ListViewItem).SubItems(col).Text, Decimal), _
+                CType(CType(y, ListViewItem).SubItems(col).Text, Decimal))
             Else
-                Return Decimal.Compare(CType(CType(y, ListViewItem).SubItems(m_intCol).Text, Decimal), _
-                CType(CType(x, ListViewItem).SubItems(m_intCol).Text, Decimal))
+                Return Decimal.Compare(CType(CType(y, ListViewItem).SubItems(col).Text, Decimal), _
+                CType(CType(x, ListViewItem).SubItems(col).Text, Decimal))
             End If
         ElseIf m_SortType = SortType.ByDateTime Then
             If m_enmSort = SortOrder.Ascending Then
                 ' Text that cannot be read as a date throws InvalidCastException.
-                Return Date.Compare(CType(CType(x, ListViewItem).SubItems(m_intCol).Text, Date), _
-                CType(CType(y, ListViewItem).SubItems(m_intCol).Text, Date))
+                Return Date.Compare(CType(CType(x, ListViewItem).SubItems(col).Text, Date), _
+                CType(CType(y, ListViewItem).SubItems(col).Text, Date))
             Else
-                Return Date.Compare(CType(CType(y, ListViewItem).SubItems(m_intCol).Text, Date), _
-                CType(CType(x, ListViewItem).SubItems(m_intCol).Text, Date))
+                Return Date.Compare(CType(CType(y, ListViewItem).SubItems(col).Text, Date), _
+                CType(CType(x, ListViewItem).SubItems(col).Text, Date))
             End If
         Else
             If m_enmSort = SortOrder.Ascending Then
                 ' Culture-aware text comparison, so "10" sorts before "9".
-                Return String.Compare(CType(x, ListViewItem).SubItems(m_intCol).Text, _
-                CType(y, ListViewItem).SubItems(m_intCol).Text)
+                Return String.Compare(CType(x, ListViewItem).SubItems(col).Text, _
+                CType(y, ListViewItem).SubItems(col).Text)
             Else
-                Return String.Compare(CType(y, ListViewItem).SubItems(m_intCol).Text, _
-                CType(x, ListViewItem).SubItems(m_intCol).Text)
+                Return String.Compare(CType(y, ListViewItem).SubItems(col).Text, _
+                CType(x, ListViewItem).SubItems(col).Text)
             End If
         End If
     End Function

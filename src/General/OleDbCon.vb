@@ -91,6 +91,8 @@ Public Class OleDbCon
             g_AppLog.WriteLine(EnumLogMode.DEBUG, sqlStr)
 
             dataAdpt.SelectCommand = New OleDbCommand(sqlStr, Me.m_DbCon)
+            ' As in SelectSql, the nested transaction takes precedence over the outer one.
+            dataAdpt.SelectCommand.Transaction = If(m_subTransaction, m_Transaction)
             ' The builder attaches itself to the adapter, so the returned adapter can push changes
             ' in datTable back with Update. This needs a primary key in the selected table.
             Dim Builder As OleDbCommandBuilder = New OleDbCommandBuilder(dataAdpt)
@@ -274,6 +276,8 @@ Public Class OleDbCon
         ' End any nested transaction first with CommitSubTrans or RollbackSubTrans, otherwise
         ' m_subTransaction stays set and later commands keep using it.
         Me.m_Transaction.Commit()
+        ' Cleared so later commands run on their own again; if Commit throws, it is left set.
+        Me.m_Transaction = Nothing
     End Sub
 
     ''' ------------------------------------------------------------------------------------------
@@ -285,6 +289,7 @@ Public Class OleDbCon
     Public Sub RollbackTrans()
         g_AppLog.WriteLine(EnumLogMode.DEBUG, "Rollback Transaction")
         Me.m_Transaction.Rollback()
+        Me.m_Transaction = Nothing
     End Sub
 
     ''' ------------------------------------------------------------------------------------------
@@ -317,9 +322,9 @@ Public Class OleDbCon
             Case "System.Int16", "System.Int32", "System.Int64"
                 Return CType(dbValue, String)
             Case Else
-                ' Other types use VB string conversion, so decimal separators follow the current
-                ' culture.
-                Return CType(dbValue, String)
+                ' Other types are written in the invariant culture, so a decimal separator is
+                ' always a point.
+                Return Convert.ToString(dbValue, Globalization.CultureInfo.InvariantCulture)
         End Select
     End Function
 
@@ -348,7 +353,8 @@ Public Class OleDbCon
         Dim ret As Integer
 
         DbCmd = New OleDbCommand(defStr, Me.m_DbCon)
-        ' Unlike ExecuteSql, the statement is neither logged nor attached to a transaction.
+        ' Unlike ExecuteSql, the statement is not logged.
+        DbCmd.Transaction = If(m_subTransaction, m_Transaction)
         ret = DbCmd.ExecuteNonQuery()
 
         Return (ret)
