@@ -449,6 +449,8 @@ Partial Public Class frmLog
             m_DoNotExec = False
 
         Catch exp As Exception
+            ' The guard is cleared so that later changes and selections are handled again.
+            m_DoNotExec = False
             g_AppLog.WriteLine(General.AppLog.EnumLogMode.RELEASE, exp.Message & vbCrLf & exp.StackTrace)
             msg = g_ClsAppMessage.GetMessage("Message000")
             MessageBox.Show(msg, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -480,6 +482,7 @@ Partial Public Class frmLog
             g_setting.frmLog_rdbType = rdbType.Checked
 
         Catch exp As Exception
+            m_DoNotExec = False
             g_AppLog.WriteLine(General.AppLog.EnumLogMode.RELEASE, exp.Message & vbCrLf & exp.StackTrace)
             msg = g_ClsAppMessage.GetMessage("Message000")
             MessageBox.Show(msg, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)

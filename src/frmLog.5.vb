@@ -379,7 +379,7 @@ Partial Public Class frmLog
                 If Mid(data, i, 1) = vbTab Then
                     ' A new row gets one item text plus five subitems, so index 0-5 can be
                     ' written. A sixth tab on one line indexes past that, and the error goes to
-                    ' the handler below.
+                    ' the handler below, which ends the update.
                     If linestr + 1 > gd.Items.Count Then
                         lvi = gd.Items.Add("")
                         For j = 0 To gd.Columns.Count - 1
@@ -415,6 +415,7 @@ Partial Public Class frmLog
             gd.EndUpdate()
 
         Catch ex As Exception
+            gd.EndUpdate()
             g_AppLog.WriteLine(General.AppLog.EnumLogMode.RELEASE, ex.Message & vbCrLf & ex.StackTrace)
             strMsg = g_ClsAppMessage.GetMessage("Message000")
             MessageBox.Show(strMsg, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)

@@ -50,7 +50,10 @@ Partial Public Class frmLog
     Private Sub btnPrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPrint.Click
         Try
             Dim f As New frmPrint
-            If f.ShowDialog() = DialogResult.Cancel Then Exit Sub
+            If f.ShowDialog() = DialogResult.Cancel Then
+                f.Dispose()
+                Exit Sub
+            End If
             f.Dispose()
 
             Dim PrinterName As String
@@ -247,7 +250,7 @@ Partial Public Class frmLog
                         nLineNoInPage += 3
                         nLineNoInPage += 1
 
-                        nCount = 5   'from the top start repeat report header.
+                        nCount = 4   'from the top start repeat report header.
                         m_TotalPage += 1
                     End If
                 End While

@@ -27,6 +27,7 @@ Partial Public Class frmLog
             Dim frm As frmPrint = New frmPrint
             ' Cancel leaves without printing.
             If frm.ShowDialog = DialogResult.Cancel Then
+                frm.Dispose()
                 Exit Sub
             End If
             frm.Dispose()
@@ -269,11 +270,11 @@ Partial Public Class frmLog
                     End If
                     intCntX = intCntX + 1
                     intTmpLen = intTmpLen + 1
-                    ' A page break adds six overhead rows and restarts the page tally at 7.
+                    ' A page break adds six overhead rows and restarts the page tally at 6.
                     If intTmpLen > MaxLines - 1 And m_SRforPrint.Peek > -1 Then
                         intLen = intLen + 3
                         intLen = intLen + 3
-                        intTmpLen = 7
+                        intTmpLen = 6
                         m_TotalPage = m_TotalPage + 1
                     End If
                 End While
@@ -526,6 +527,7 @@ Partial Public Class frmLog
                 Dim frmPW As frmPassword
                 frmPW = New frmPassword
                 dlgResult = frmPW.ShowDialog()
+                frmPW.Dispose()
                 If dlgResult = DialogResult.Cancel Then
                     Exit Sub
                 End If
@@ -537,7 +539,6 @@ Partial Public Class frmLog
                 Else
                     isAllDelete = False
                 End If
-                frmPW.Dispose()
 
                 strMessage = g_ClsAppMessage.GetMessage("Message014")
                 If MessageBox.Show(strMessage, Application.ProductName, _

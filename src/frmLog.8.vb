@@ -371,13 +371,13 @@ Partial Public Class frmLog
 			Try
 				Dim passwd As New frmPassword
 				Dim ret As DialogResult = passwd.ShowDialog
+				passwd.Dispose()
 				' Only a Yes result from the password dialog allows the delete to go on. Any other
 				' non-Cancel result also returns without deleting.
 				If ret = DialogResult.Cancel Then
 					Exit Sub
 				End If
 				Dim flag_passwd As Boolean = IIf(ret = DialogResult.Yes, True, False)
-				passwd.Dispose()
 				If Not flag_passwd Then
 					Exit Sub
 				End If

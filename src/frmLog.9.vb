@@ -454,6 +454,7 @@ Partial Public Class frmLog
 
         dlg = New frmRead
         dlg.ShowDialog()
+        dlg.Dispose()
         ' Set when the import dialog closes; the view is rebuilt only after a finished import.
         If g_isCancel = True Then
             Exit Sub
@@ -472,8 +473,8 @@ Partial Public Class frmLog
         Try
             Dim dlg As New frmPrint
             Dim rtn As DialogResult = dlg.ShowDialog()
-            If rtn = System.Windows.Forms.DialogResult.Cancel Then Return
             dlg.Dispose()
+            If rtn = System.Windows.Forms.DialogResult.Cancel Then Return
 
             If g_ClsOther.ExistPrinter(g_Setting.Printer) Then
                 printerName = g_Setting.Printer

@@ -34,6 +34,38 @@ Public Class TreeTests
         Next
     End Sub
 
+    ''' <summary>Runs the change while the log database cannot be opened, then puts it back.</summary>
+    Private Sub WithoutDatabase(ByVal change As Action)
+        Dim away As String = g_LogDataLocation & ".away"
+        File.Move(g_LogDataLocation, away)
+        Directory.CreateDirectory(g_LogDataLocation)
+        Try
+            change()
+        Finally
+            Directory.Delete(g_LogDataLocation)
+            File.Move(away, g_LogDataLocation)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub GroupingWorksAgainAfterARebuildFails()
+        Fresh()
+        Dim trees As New List(Of String())
+        Run(Sub(f)
+                Import(Record("S1", "2020/05/12 10:30:00", "CALIBRATION"))
+                f.chkSerialNo.Checked = False
+                WithoutDatabase(Sub() f.rdbType.Checked = True)
+                f.chkUserID.Checked = True
+                trees.Add(Paths(f))
+                WithoutDatabase(Sub() f.chkStationID.Checked = True)
+                f.chkUserID.Checked = False
+                trees.Add(Paths(f))
+            End Sub)
+        Assert.Equal(2, Dialogs.FindAll(Function(d) d = Message("Message000")).Count)
+        Assert.Equal({"U1", "U1\CALIBRATION", "U1\CALIBRATION\2020/05"}, trees(0))
+        Assert.Equal({"ST1", "ST1\CALIBRATION", "ST1\CALIBRATION\2020/05"}, trees(1))
+    End Sub
+
     <Fact>
     Public Sub RefreshRebuildsTheTreeFromTheDatabase()
         Fresh()
@@ -134,5 +166,14 @@ Public Class TreeTests
             End Sub)
         Assert.Equal({"S10 S2 S9", "S9 S2 S10", "05/03/2020 05/11/2020 05/20/2020", "0001 0002 0003", "0003 0002 0001", "2020/05"}, orders.ToArray())
         Assert.DoesNotContain(Message("Message000"), Dialogs)
+    End Sub
+
+    ''' <summary>A row that lacks the sorted column is compared on column 0, in that comparison alone.</summary>
+    <Fact>
+    Public Sub SortFallsBackToColumn0OnlyForARowWithoutTheColumn()
+        Dim sorter As Collections.IComparer = New General.Comparer().Sorter(2, General.Comparer.SortOrder.Ascending)
+        Dim a As New ListViewItem({"a", "x", "1"})
+        Assert.True(sorter.Compare(a, New ListViewItem("b")) < 0)
+        Assert.True(sorter.Compare(a, New ListViewItem({"c", "x", "0"})) > 0)
     End Sub
 End Class
