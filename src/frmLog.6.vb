@@ -50,11 +50,9 @@ Partial Public Class frmLog
     Private Sub btnPrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPrint.Click
         Try
             Dim f As New frmPrint
-            If f.ShowDialog() = DialogResult.Cancel Then
-                f.Dispose()
-                Exit Sub
-            End If
+            Dim result As DialogResult = f.ShowDialog()
             f.Dispose()
+            If result = DialogResult.Cancel Then Exit Sub
 
             Dim PrinterName As String
             If g_ClsOther.ExistPrinter(g_Setting.Printer) Then

@@ -25,12 +25,12 @@ Partial Public Class frmLog
             Dim isTest As Boolean
 
             Dim frm As frmPrint = New frmPrint
+            Dim result As DialogResult = frm.ShowDialog
+            frm.Dispose()
             ' Cancel leaves without printing.
-            If frm.ShowDialog = DialogResult.Cancel Then
-                frm.Dispose()
+            If result = DialogResult.Cancel Then
                 Exit Sub
             End If
-            frm.Dispose()
 
             Dim msData As MemoryStream
 
