@@ -26,11 +26,11 @@ Public Class Setting
         Dim objIniFile As SMUSBVIEW.General.IniFile = New SMUSBVIEW.General.IniFile
         Dim strFontName As String = objIniFile.ReadValueFromIniFile("DisplaySetting", "FontName", "", m_IniFileName)
         If (strFontName = "") Then
-            Return -2
+            Return OVER
         End If
         Dim fltFontSize As Single = CSng(objIniFile.ReadValueFromIniFile("DisplaySetting", "FontSize", "-1", m_IniFileName))
         If (fltFontSize = -1) Then
-            Return -2
+            Return OVER
         End If
         m_Font = New System.Drawing.Font(strFontName, fltFontSize)
         m_Printer = objIniFile.ReadValueFromIniFile("DisplaySetting", "Printer", "", m_IniFileName)

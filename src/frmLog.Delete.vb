@@ -140,7 +140,7 @@ Partial Public Class frmLog
                 End If
             End If
 			
-			Con = New OleDbCon(g_LogDataLocation, MDB_PASSWORD, 1000, 10)
+			Con = New OleDbCon(g_LogDataLocation, MDB_PASSWORD, SQL_RETRY_INTERVAL, SQL_RETRY_TIMES)
 			
 			'削除基準に一致するデータを取得しておく
 			seqNoList = ""

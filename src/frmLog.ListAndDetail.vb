@@ -44,7 +44,7 @@ Partial Public Class frmLog
         Conn = Nothing
         Try
             '****Connect database
-            Conn = New General.OleDbCon(g_LogDataLocation, MDB_PASSWORD, 1000, 10)
+            Conn = New General.OleDbCon(g_LogDataLocation, MDB_PASSWORD, SQL_RETRY_INTERVAL, SQL_RETRY_TIMES)
             Dim strSql As String
             '****Selected criteria date created
             strSql = "SELECT DISTINCT"
@@ -226,23 +226,23 @@ Partial Public Class frmLog
         End If
         '****Get selected record values
         Dim strSeqNo As Integer
-        ' SubItems(7) is the sequence number added last in RefreshHistoryList; only seven headers
+        ' The ID column is the sequence number added last in RefreshHistoryList; only seven headers
         ' are created there, so this eighth value has no column of its own but is still read back
         ' here.
-        strSeqNo = lvwHistory.SelectedItems(0).SubItems(7).Text
+        strSeqNo = lvwHistory.SelectedItems(0).SubItems(LVM_HISTORY_ID_COL).Text
         Dim strSerialNo As String
-        strSerialNo = lvwHistory.SelectedItems(0).SubItems(1).Text
+        strSerialNo = lvwHistory.SelectedItems(0).SubItems(LVM_HISTORY_SERIAL_NO_COL).Text
         Dim strTimeDate As Date
         ' This parses the text written with Format "G", so the round trip depends on the same
         ' culture date format.
-        strTimeDate = lvwHistory.SelectedItems(0).SubItems(5).Text
+        strTimeDate = lvwHistory.SelectedItems(0).SubItems(LVM_HISTORY_LOGDATE_COL).Text
 
         Dim Conn As General.OleDbCon
 
         Conn = Nothing
         Try
             '****DB connect
-            Conn = New General.OleDbCon(g_LogDataLocation, MDB_PASSWORD, 1000, 10)
+            Conn = New General.OleDbCon(g_LogDataLocation, MDB_PASSWORD, SQL_RETRY_INTERVAL, SQL_RETRY_TIMES)
 
             '****SQL statement made
             Dim strSql As String

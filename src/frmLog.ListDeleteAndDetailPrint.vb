@@ -28,12 +28,12 @@ Partial Public Class frmLog
         Cursor.Current = Cursors.WaitCursor
         Try
             'リストからデータ取得. デリート準備
-            If lvwHistory.Columns(0).Text = g_ClsAppMessage.GetMessage("String121") Then
+            If lvwHistory.Columns(LVM_HISTORY_NO_COL).Text = g_ClsAppMessage.GetMessage("String121") Then
                 ' When column 0 carries the String121 header, the list shows single logs; column 7
                 ' holds SEQNO and only that one log is deleted.
-                seqNo = lvwHistory.Items(m_lastSelectedIndex).SubItems(7).Text
-                sDate = lvwHistory.Items(m_lastSelectedIndex).SubItems(1).Text
-                sTime = lvwHistory.Items(m_lastSelectedIndex).SubItems(5).Text
+                seqNo = lvwHistory.Items(m_lastSelectedIndex).SubItems(LVM_HISTORY_ID_COL).Text
+                sDate = lvwHistory.Items(m_lastSelectedIndex).SubItems(LVM_HISTORY_SERIAL_NO_COL).Text
+                sTime = lvwHistory.Items(m_lastSelectedIndex).SubItems(LVM_HISTORY_LOGDATE_COL).Text
                 isListFromTree = True
             Else
                 isListFromTree = False
@@ -182,7 +182,7 @@ Partial Public Class frmLog
 
             End If
 
-            cnn = New OleDbCon(g_LogDataLocation, MDB_PASSWORD, 1000, 10)
+            cnn = New OleDbCon(g_LogDataLocation, MDB_PASSWORD, SQL_RETRY_INTERVAL, SQL_RETRY_TIMES)
             ' All deletes share one transaction; if anything throws, CommitTrans is skipped and
             ' Finally only disconnects.
             cnn.BeginTrans()

@@ -22,9 +22,9 @@ Partial Public Class frmLog
 
             sender.BeginUpdate()
             Dim sort As Comparer.SortType
-            If e.Column = 0 Then
+            If e.Column = LVM_HISTORY_NO_COL Then
                 sort = Comparer.SortType.ByDecimal
-            ElseIf e.Column = 5 Then
+            ElseIf e.Column = LVM_HISTORY_LOGDATE_COL Then
                 sort = Comparer.SortType.ByDateTime
             Else
                 sort = Comparer.SortType.ByString
@@ -372,7 +372,7 @@ Partial Public Class frmLog
             Dim CalipationTestSpan As String = ""
             Dim HistoryCondition As String = ""
 
-            con = New OleDbCon(g_LogDataLocation, MDB_PASSWORD, 1000, 10)
+            con = New OleDbCon(g_LogDataLocation, MDB_PASSWORD, SQL_RETRY_INTERVAL, SQL_RETRY_TIMES)
             ' Tree path segments are consumed in the fixed order serial, station, user, counting
             ' only checked boxes. For example, "123\ST1" with serial and station checked gives
             ' SERIALNO = '123' AND STATIONID = 'ST1'.

@@ -133,7 +133,7 @@ Partial Public Class frmLog
             btnReport.Enabled = False
             ClearHistoryDetail()
             ' issue 12608
-            db = New General.OleDbCon(g_LogDataLocation, MDB_PASSWORD, 1000, 10)
+            db = New General.OleDbCon(g_LogDataLocation, MDB_PASSWORD, SQL_RETRY_INTERVAL, SQL_RETRY_TIMES)
 
             Dim oRs As OleDb.OleDbDataReader
             Dim TargetNode As TreeNode

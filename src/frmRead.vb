@@ -202,7 +202,7 @@ ErrHandle:
                             If Not IsDate(TestTime) Then
                                 ' Unparseable stamps fall back to this date so CDate in InsertData
                                 ' gets a valid value.
-                                TestTime = #1/1/1900#
+                                TestTime = NonValueDate
                             End If
                         Case "ITEM         :"
                             Item = words(1)
@@ -328,7 +328,7 @@ ErrHandle:
         Dim objConn As OleDbCon = Nothing
         Try
             '開啟資料庫連結
-            objConn = New OleDbCon(g_LogDataLocation, MDB_PASSWORD, 1000, 10)
+            objConn = New OleDbCon(g_LogDataLocation, MDB_PASSWORD, SQL_RETRY_INTERVAL, SQL_RETRY_TIMES)
             objConn.BeginTrans()
 
             Dim SqlOp As String    'SQL 運算字串

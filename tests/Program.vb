@@ -212,7 +212,7 @@ Public Module Program
 
     ''' <summary>Uses the log database through the program's own OleDbCon, then disconnects.</summary>
     Public Function Database(Of T)(ByVal use As Func(Of OleDbCon, T)) As T
-        Dim con As New OleDbCon(g_LogDataLocation, MDB_PASSWORD, 1000, 10)
+        Dim con As New OleDbCon(g_LogDataLocation, MDB_PASSWORD, SQL_RETRY_INTERVAL, SQL_RETRY_TIMES)
         Try
             Return use(con)
         Finally
