@@ -341,7 +341,7 @@ Partial Public Class frmLog
 		End If
 		
 		' The stored index must still be inside the current list.
-		If tvwHistory.SelectedNode Is Nothing Or CInt(lvwHistory.Items.Count) - 1 < m_lastSelectedIndex Then
+		If tvwHistory.SelectedNode Is Nothing Or lvwHistory.Items.Count - 1 < m_lastSelectedIndex Then
 			mniDeleteList.Enabled = False
 			Exit Sub
 		End If
@@ -365,7 +365,7 @@ Partial Public Class frmLog
 	Private Sub mniDeleteList_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mniDeleteList.Click
 		Dim Messages As String
 		Try
-			If tvwHistory.SelectedNode Is Nothing Or CInt(lvwHistory.Items.Count) - 1 < m_lastSelectedIndex Then
+			If tvwHistory.SelectedNode Is Nothing Or lvwHistory.Items.Count - 1 < m_lastSelectedIndex Then
 				Exit Sub
 			End If
 			Try
@@ -377,8 +377,7 @@ Partial Public Class frmLog
 				If ret = DialogResult.Cancel Then
 					Exit Sub
 				End If
-				Dim flag_passwd As Boolean = IIf(ret = DialogResult.Yes, True, False)
-				If Not flag_passwd Then
+				If ret <> DialogResult.Yes Then
 					Exit Sub
 				End If
 				

@@ -324,11 +324,8 @@ Partial Public Class frmLog
                 End Select
             Else
                 'リストから作成
-                Dim str As String
-
-                str = itemName
                 ' Only these two kinds delete anything; any other name leaves the data untouched.
-                Select Case str
+                Select Case itemName
                     Case "CALIBRATION"
                         sqlCondition = "DELETE"
                         sqlCondition &= " FROM USB"
@@ -486,7 +483,7 @@ Partial Public Class frmLog
             Dim sr As IO.MemoryStream
             sr = MakeLogStream(",")
 
-            m_SRforPrint = New IO.StreamReader(CType(sr, IO.Stream))
+            m_SRforPrint = New IO.StreamReader(sr)
 
             Dim pd As New PrintDocument
             If printerName <> "" Then pd.PrinterSettings.PrinterName = printerName
@@ -530,7 +527,7 @@ Partial Public Class frmLog
         Dim sr As New System.IO.MemoryStream
         ' The writer is flushed but never closed, since closing it would also close the
         ' MemoryStream handed back to the caller.
-        Dim sw As New System.IO.StreamWriter(CType(sr, IO.Stream))
+        Dim sw As New System.IO.StreamWriter(sr)
         Dim str, rep As String
 
         If m_LogType = "CALIBRATION" Then

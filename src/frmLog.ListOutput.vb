@@ -294,8 +294,8 @@ Partial Public Class frmLog
                 ' Fields are split on commas and drawn left to right. The n-th field uses
                 ' m_PrintAttr(n - 1), so a line must not have more fields than there are columns.
                 If InStr(sLine, cFldDelimiter) > 0 Then
-                    sField = Microsoft.VisualBasic.Left(sLine, CInt(InStr(sLine, cFldDelimiter)) - 1)
-                    sLine = Mid(sLine, CInt(InStr(sLine, cFldDelimiter)) + 1)
+                    sField = Microsoft.VisualBasic.Left(sLine, InStr(sLine, cFldDelimiter) - 1)
+                    sLine = Mid(sLine, InStr(sLine, cFldDelimiter) + 1)
                 ElseIf sLine = "" Then
                     Exit While
                 Else
@@ -323,8 +323,8 @@ Partial Public Class frmLog
 
                 While True
                     If InStr(sLine, cFldDelimiter) > 0 Then
-                        sField = Microsoft.VisualBasic.Left(sLine, CInt(InStr(sLine, cFldDelimiter)) - 1)
-                        sLine = Mid(sLine, CInt(InStr(sLine, cFldDelimiter)) + 1)
+                        sField = Microsoft.VisualBasic.Left(sLine, InStr(sLine, cFldDelimiter) - 1)
+                        sLine = Mid(sLine, InStr(sLine, cFldDelimiter) + 1)
                     ElseIf sLine = "" Then
                         Exit While
                     Else
@@ -368,7 +368,6 @@ Partial Public Class frmLog
         ' connection opens.
         Dim SelectedNodePath As String = tvwHistory.SelectedNode.FullPath
         Try
-            Dim tmp As Short
             Dim CalipationTestSpan As String = ""
             Dim HistoryCondition As String = ""
 
@@ -377,8 +376,7 @@ Partial Public Class frmLog
             ' only checked boxes. For example, "123\ST1" with serial and station checked gives
             ' SERIALNO = '123' AND STATIONID = 'ST1'.
             If chkSerialNo.Checked = True Then
-                tmp = InStr(SelectedNodePath, "\")
-                If tmp = 0 Then
+                If InStr(SelectedNodePath, "\") = 0 Then
                     HistoryCondition = HistoryCondition & " AND " & "SERIALNO = '" & Replace(SelectedNodePath.Substring(0), "'", "''") & "'"
                     SelectedNodePath = ""
                 Else
@@ -387,8 +385,7 @@ Partial Public Class frmLog
                 End If
             End If
             If chkStationID.Checked = True Then
-                tmp = InStr(SelectedNodePath, "\")
-                If tmp = 0 Then
+                If InStr(SelectedNodePath, "\") = 0 Then
                     HistoryCondition = HistoryCondition & " AND " & "STATIONID = '" & Replace(SelectedNodePath.Substring(0), "'", "''") & "'"
                     SelectedNodePath = ""
                 Else
@@ -397,8 +394,7 @@ Partial Public Class frmLog
                 End If
             End If
             If chkUserID.Checked = True Then
-                tmp = InStr(SelectedNodePath, "\")
-                If tmp = 0 Then
+                If InStr(SelectedNodePath, "\") = 0 Then
                     HistoryCondition = HistoryCondition & " AND " & "USERID = '" & Replace(SelectedNodePath.Substring(0), "'", "''") & "'"
                     SelectedNodePath = ""
                 Else
@@ -427,7 +423,7 @@ Partial Public Class frmLog
                 CalipationTestSpan = CalipationTestSpan & " AND TIMEDATE >= #" & _
                     Format(New Date(CInt(dateGroup.Substring(0, 4)), CInt(dateGroup.Substring(5, 2)), 1), "s").Substring(0, 10) & _
                     "# AND TIMEDATE < #" & _
-                    Format(CDate(New Date(CInt(dateGroup.Substring(0, 4)), CInt(dateGroup.Substring(5, 2)), 1)).AddMonths(1), "s").Substring(0, 10) & _
+                    Format(New Date(CInt(dateGroup.Substring(0, 4)), CInt(dateGroup.Substring(5, 2)), 1).AddMonths(1), "s").Substring(0, 10) & _
                     "#"
             End If
             If HistoryCondition <> "" Then

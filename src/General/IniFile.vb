@@ -39,13 +39,13 @@ Public Class IniFile
     ''' <seealso cref="SMUSBVIEW.General.IniFile.WriteValueToIniFile">
     ''' </seealso>
     Public Function ReadValueFromIniFile(ByVal sectionName As String, ByVal keyName As String, ByVal defaultValue As String, ByVal iniFileName As String) As String
-        Dim ret, len As Int32
+        Dim len As Int32
         ' The buffer holds 256 characters; a longer value comes back cut to 255 plus the
         ' terminating null.
         Dim tmp As String = Space(256)
 
         len = 256
-        ret = GetPrivateProfileString(sectionName, keyName, defaultValue, tmp, len, iniFileName)
+        GetPrivateProfileString(sectionName, keyName, defaultValue, tmp, len, iniFileName)
         ' The API puts a null after the value; only the text before it is kept and the space
         ' padding is discarded. A missing key with an empty default gives "".
         tmp = tmp.Substring(0, InStr(tmp, Chr(0)) - 1)
@@ -63,7 +63,7 @@ Public Class IniFile
     ''' </seealso>
     Public Sub WriteValueToIniFile(ByVal sectionName As String, ByVal keyName As String, ByVal value As String, ByVal iniFileName As String)
         ' The result is not checked, so a failed write raises no error.
-        Dim ret As Int32 = WritePrivateProfileString(sectionName, keyName, value, iniFileName)
+        WritePrivateProfileString(sectionName, keyName, value, iniFileName)
     End Sub
 End Class
 End Namespace
