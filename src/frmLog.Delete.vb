@@ -17,40 +17,40 @@ Partial Public Class frmLog
 		Dim iRetCnt As Integer
 		Dim Con As OleDbCon = Nothing
 		Dim deleteMode As Short
-		Dim field2 As String
-		Dim field3 As String
+		Dim strYearMonth As String
+		Dim sqlCondition As String
 		Dim seqNoList As String
 		
 		Dim parentNode As TreeNode
 		Dim treeNodeCollection As TreeNodeCollection
-		Dim path2 As String
+		Dim strToken As String
 		Dim path As String
-		Dim node2 As String
+		Dim strOriginal As String
 		Dim nodeType As Short
 		
-		Dim flag2 As Boolean
+		Dim isPathLeft As Boolean
 		
 		System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 		Try
 			path = tvwHistory.SelectedNode.FullPath
-			node2 = path
+			strOriginal = path
 			nodeType = tvwHistory.SelectedNode.ImageIndex
 			parentNode = tvwHistory.SelectedNode.Parent
 			
 			'指定階層の特定（パス名から年月を取得しておく）
-			field2 = ""
+			strYearMonth = ""
 			' The radio button sets where the year-month sits in the path. When checked, it is the
 			' last segment. Otherwise it is everything before the last backslash, or the whole
 			' path if there is none.
 			If rdbType.Checked Then
 				If InStr(path, "\") > 0 Then
-					field2 = Mid(path, InStrRev(path, "\") + 1)
+					strYearMonth = Mid(path, InStrRev(path, "\") + 1)
 				End If
 			Else
 				If InStr(path, "\") > 0 Then
-					field2 = Mid(path, 1, InStrRev(path, "\") - 1)
+					strYearMonth = Mid(path, 1, InStrRev(path, "\") - 1)
 				Else
-					field2 = path
+					strYearMonth = path
 				End If
 			End If
 			
@@ -90,52 +90,52 @@ Partial Public Class frmLog
 			End Select
 			
 			'IDが存在するかどうか
-			flag2 = True
-			field3 = ""
+			isPathLeft = True
+			sqlCondition = ""
 			If chkSerialNo.Checked Then
-				field3 = "WHERE"
+				sqlCondition = "WHERE"
                 ' Each checked ID filter takes the leading path segment and strips it from path.
                 ' Single quotes are doubled so the value stays inside the SQL literal.
                 If InStr(path, "\") > 0 Then
-                    field3 = field3 & " SERIALNO = '" & path.Substring(0, InStr(path, "\") - 1).Replace("'", "''") & "'"
+                    sqlCondition = sqlCondition & " SERIALNO = '" & path.Substring(0, InStr(path, "\") - 1).Replace("'", "''") & "'"
                     path = Mid(path, InStr(path, "\") + 1)
                 Else
-                    field3 = field3 & " SERIALNO = '" & path.Replace("'", "''") & "'"
+                    sqlCondition = sqlCondition & " SERIALNO = '" & path.Replace("'", "''") & "'"
                     path = ""
                     ' The path has run out, so any later ID filters add no condition.
-                    flag2 = False
+                    isPathLeft = False
                 End If
 			End If
 			
-			If (chkStationID.Checked And flag2) Then
-				If field3 = "" Then
-					field3 = "WHERE"
+			If (chkStationID.Checked And isPathLeft) Then
+				If sqlCondition = "" Then
+					sqlCondition = "WHERE"
 				Else
-					field3 = field3 & " AND"
+					sqlCondition = sqlCondition & " AND"
 				End If
 				
                 If InStr(path, "\") > 0 Then
-                    field3 = field3 & " STATIONID = '" & path.Substring(0, InStr(path, "\") - 1).Replace("'", "''") & "'"
+                    sqlCondition = sqlCondition & " STATIONID = '" & path.Substring(0, InStr(path, "\") - 1).Replace("'", "''") & "'"
                     path = Mid(path, InStr(path, "\") + 1)
                 Else
-                    field3 = field3 & " STATIONID = '" & path.Replace("'", "''") & "'"
+                    sqlCondition = sqlCondition & " STATIONID = '" & path.Replace("'", "''") & "'"
                     path = ""
-                    flag2 = False
+                    isPathLeft = False
                 End If
 			End If
 			
-			If (chkUserID.Checked And flag2) Then
-				If field3 = "" Then
-					field3 = "WHERE"
+			If (chkUserID.Checked And isPathLeft) Then
+				If sqlCondition = "" Then
+					sqlCondition = "WHERE"
 				Else
-					field3 = field3 & " AND"
+					sqlCondition = sqlCondition & " AND"
 				End If
 				
                 If InStr(path, "\") > 0 Then
-                    field3 = field3 & " USERID = '" & path.Substring(0, InStr(path, "\") - 1).Replace("'", "''") & "'"
+                    sqlCondition = sqlCondition & " USERID = '" & path.Substring(0, InStr(path, "\") - 1).Replace("'", "''") & "'"
                     path = Mid(path, InStr(path, "\") + 1)
                 Else
-                    field3 = field3 & " USERID = '" & path.Replace("'", "''") & "'"
+                    sqlCondition = sqlCondition & " USERID = '" & path.Replace("'", "''") & "'"
                     path = ""
                 End If
             End If
@@ -144,11 +144,11 @@ Partial Public Class frmLog
 			
 			'削除基準に一致するデータを取得しておく
 			seqNoList = ""
-            ' If no ID filter is checked, field3 is empty, no SELECT runs, and seqNoList stays
+            ' If no ID filter is checked, sqlCondition is empty, no SELECT runs, and seqNoList stays
             ' empty.
-            If field3 <> "" Then
-                field3 = "SELECT DISTINCT SEQNO FROM USB " & field3
-                Dim dr As OleDbDataReader = Con.SelectSql(field3)
+            If sqlCondition <> "" Then
+                sqlCondition = "SELECT DISTINCT SEQNO FROM USB " & sqlCondition
+                Dim dr As OleDbDataReader = Con.SelectSql(sqlCondition)
                 Dim comma As String = ""
                 While dr.Read
                     seqNoList = seqNoList & comma & dr.GetValue(0)
@@ -167,32 +167,32 @@ Partial Public Class frmLog
 			Select Case deleteMode
 				Case 1
 					'全体削除
-					field3 = "DELETE"
+					sqlCondition = "DELETE"
 					'1:対象
-					field3 = field3 & " FROM USB "
-					field3 = field3 & " WHERE SEQNO IN (" & seqNoList & ")"
-					Con.ExecuteSql(field3)
+					sqlCondition = sqlCondition & " FROM USB "
+					sqlCondition = sqlCondition & " WHERE SEQNO IN (" & seqNoList & ")"
+					Con.ExecuteSql(sqlCondition)
 				Case 2
 					'台帳タイトル
 					Select Case nodeType
 						Case 7
 							'校正タイトル
 							'ITEM= 'CALIBRATION'
-							field3 = "DELETE"
+							sqlCondition = "DELETE"
 							'1:対象
-							field3 = field3 & " FROM USB"
-							field3 = field3 & " WHERE SEQNO IN (" & seqNoList & ") "
-							field3 = field3 & " AND ITEM = 'CALIBRATION'"
-							Con.ExecuteSql(field3)
+							sqlCondition = sqlCondition & " FROM USB"
+							sqlCondition = sqlCondition & " WHERE SEQNO IN (" & seqNoList & ") "
+							sqlCondition = sqlCondition & " AND ITEM = 'CALIBRATION'"
+							Con.ExecuteSql(sqlCondition)
 						Case 8
 							'BTタイトル
 							'ITEM= 'BUMP TEST'
-							field3 = "DELETE"
+							sqlCondition = "DELETE"
 							'1:対象
-							field3 = field3 & " FROM USB"
-							field3 = field3 & " WHERE SEQNO IN (" & seqNoList & ") "
-							field3 = field3 & " AND trim(ITEM) = 'BUMP TEST'"
-							Con.ExecuteSql(field3)
+							sqlCondition = sqlCondition & " FROM USB"
+							sqlCondition = sqlCondition & " WHERE SEQNO IN (" & seqNoList & ") "
+							sqlCondition = sqlCondition & " AND trim(ITEM) = 'BUMP TEST'"
+							Con.ExecuteSql(sqlCondition)
 					End Select
 				Case 3
 					'年月
@@ -200,29 +200,29 @@ Partial Public Class frmLog
 						Case 7
 							'校正タイトル
 							'ITEM= 'CALIBRATION'
-							field3 = "DELETE"
+							sqlCondition = "DELETE"
 							'1:対象
-							field3 = field3 & " FROM USB"
-							field3 = field3 & " WHERE SEQNO IN (" & seqNoList & ") "
-							field3 = field3 & " AND ITEM = 'CALIBRATION'"
-							' field2 is read as a year and month at positions 0-3 and 5-6. For
+							sqlCondition = sqlCondition & " FROM USB"
+							sqlCondition = sqlCondition & " WHERE SEQNO IN (" & seqNoList & ") "
+							sqlCondition = sqlCondition & " AND ITEM = 'CALIBRATION'"
+							' strYearMonth is read as a year and month at positions 0-3 and 5-6. For
 							' "2015/03", the range is #2015-03-01# up to #2015-04-01#. The "s"
 							' format cut to 10 characters gives the date part only. AddMonths
 							' rolls December over into January of the next year.
-							field3 = field3 & " AND TIMEDATE >= #" & Format(New Date(field2.Substring(0, 4), field2.Substring(5, 2), 1), "s").Substring(0, 10)
-							field3 = field3 & "# AND TIMEDATE < #" & Format(New Date(field2.Substring(0, 4), field2.Substring(5, 2), 1).AddMonths(1), "s").Substring(0, 10) & "#"
-							Con.ExecuteSql(field3)
+							sqlCondition = sqlCondition & " AND TIMEDATE >= #" & Format(New Date(strYearMonth.Substring(0, 4), strYearMonth.Substring(5, 2), 1), "s").Substring(0, 10)
+							sqlCondition = sqlCondition & "# AND TIMEDATE < #" & Format(New Date(strYearMonth.Substring(0, 4), strYearMonth.Substring(5, 2), 1).AddMonths(1), "s").Substring(0, 10) & "#"
+							Con.ExecuteSql(sqlCondition)
 						Case 8
 							'BTタイトル
 							'ITEM= 'BUMP TEST'
-							field3 = "DELETE"
+							sqlCondition = "DELETE"
 							'1:対象
-							field3 = field3 & " FROM USB"
-							field3 = field3 & " WHERE SEQNO IN (" & seqNoList & ") "
-							field3 = field3 & " AND trim(ITEM) = 'BUMP TEST'"
-							field3 = field3 & " AND TIMEDATE >= #" & Format(New Date(field2.Substring(0, 4), field2.Substring(5, 2), 1), "s").Substring(0, 10)
-							field3 = field3 & "# AND TIMEDATE < #" & Format(New Date(field2.Substring(0, 4), field2.Substring(5, 2), 1).AddMonths(1), "s").Substring(0, 10) & "#"
-							Con.ExecuteSql(field3)
+							sqlCondition = sqlCondition & " FROM USB"
+							sqlCondition = sqlCondition & " WHERE SEQNO IN (" & seqNoList & ") "
+							sqlCondition = sqlCondition & " AND trim(ITEM) = 'BUMP TEST'"
+							sqlCondition = sqlCondition & " AND TIMEDATE >= #" & Format(New Date(strYearMonth.Substring(0, 4), strYearMonth.Substring(5, 2), 1), "s").Substring(0, 10)
+							sqlCondition = sqlCondition & "# AND TIMEDATE < #" & Format(New Date(strYearMonth.Substring(0, 4), strYearMonth.Substring(5, 2), 1).AddMonths(1), "s").Substring(0, 10) & "#"
+							Con.ExecuteSql(sqlCondition)
 					End Select
 				Case 4
 					'台帳タイトル
@@ -230,19 +230,19 @@ Partial Public Class frmLog
 						Case 7
 							'校正タイトル
 							'ITEM= 'CALIBRATION'
-							field3 = "DELETE"
+							sqlCondition = "DELETE"
 							'1:対象
-							field3 = field3 & " FROM USB"
-							field3 = field3 & " WHERE ITEM = 'CALIBRATION'"
-							Con.ExecuteSql(field3)
+							sqlCondition = sqlCondition & " FROM USB"
+							sqlCondition = sqlCondition & " WHERE ITEM = 'CALIBRATION'"
+							Con.ExecuteSql(sqlCondition)
 						Case 8
 							'BTタイトル
 							'ITEM= 'BUMP TEST'
-							field3 = "DELETE"
+							sqlCondition = "DELETE"
 							'1:対象
-							field3 = field3 & " FROM USB"
-							field3 = field3 & " WHERE trim(ITEM) = 'BUMP TEST'"
-							Con.ExecuteSql(field3)
+							sqlCondition = sqlCondition & " FROM USB"
+							sqlCondition = sqlCondition & " WHERE trim(ITEM) = 'BUMP TEST'"
+							Con.ExecuteSql(sqlCondition)
 					End Select
 				Case 5, 7
 					'年月
@@ -257,33 +257,33 @@ Partial Public Class frmLog
 						Case 7
 							'校正タイトル
 							'ITEM= 'CALIBRATION'
-							field3 = "DELETE"
+							sqlCondition = "DELETE"
 							'1:対象
-							field3 = field3 & " FROM USB"
-							field3 = field3 & " WHERE ITEM = 'CALIBRATION'"
-							field3 = field3 & " AND TIMEDATE >= #" & Format(New Date(field2.Substring(0, 4), field2.Substring(5, 2), 1), "s").Substring(0, 10)
-							field3 = field3 & "# AND TIMEDATE < #" & Format(New Date(field2.Substring(0, 4), field2.Substring(5, 2), 1).AddMonths(1), "s").Substring(0, 10) & "#"
-							Con.ExecuteSql(field3)
+							sqlCondition = sqlCondition & " FROM USB"
+							sqlCondition = sqlCondition & " WHERE ITEM = 'CALIBRATION'"
+							sqlCondition = sqlCondition & " AND TIMEDATE >= #" & Format(New Date(strYearMonth.Substring(0, 4), strYearMonth.Substring(5, 2), 1), "s").Substring(0, 10)
+							sqlCondition = sqlCondition & "# AND TIMEDATE < #" & Format(New Date(strYearMonth.Substring(0, 4), strYearMonth.Substring(5, 2), 1).AddMonths(1), "s").Substring(0, 10) & "#"
+							Con.ExecuteSql(sqlCondition)
 						Case 8
 							'BTタイトル
 							'ITEM= 'BUMP TEST'
-							field3 = "DELETE"
+							sqlCondition = "DELETE"
 							'1:対象
-							field3 = field3 & " FROM USB"
-							field3 = field3 & " WHERE trim(ITEM) = 'BUMP TEST'"
-							field3 = field3 & " AND TIMEDATE >= #" & Format(New Date(field2.Substring(0, 4), field2.Substring(5, 2), 1), "s").Substring(0, 10)
-							field3 = field3 & "# AND TIMEDATE < #" & Format(New Date(field2.Substring(0, 4), field2.Substring(5, 2), 1).AddMonths(1), "s").Substring(0, 10) & "#"
-							Con.ExecuteSql(field3)
+							sqlCondition = sqlCondition & " FROM USB"
+							sqlCondition = sqlCondition & " WHERE trim(ITEM) = 'BUMP TEST'"
+							sqlCondition = sqlCondition & " AND TIMEDATE >= #" & Format(New Date(strYearMonth.Substring(0, 4), strYearMonth.Substring(5, 2), 1), "s").Substring(0, 10)
+							sqlCondition = sqlCondition & "# AND TIMEDATE < #" & Format(New Date(strYearMonth.Substring(0, 4), strYearMonth.Substring(5, 2), 1).AddMonths(1), "s").Substring(0, 10) & "#"
+							Con.ExecuteSql(sqlCondition)
 					End Select
 				Case 6
 					'年月
-					field3 = "DELETE"
+					sqlCondition = "DELETE"
 					'1:対象
-					field3 = field3 & " FROM USB"
+					sqlCondition = sqlCondition & " FROM USB"
 					' Mode 6 deletes every item type in the month.
-					field3 = field3 & " WHERE TIMEDATE >= #" & Format(New Date(field2.Substring(0, 4), field2.Substring(5, 2), 1), "s").Substring(0, 10)
-					field3 = field3 & "# AND TIMEDATE < #" & Format(New Date(field2.Substring(0, 4), field2.Substring(5, 2), 1).AddMonths(1), "s").Substring(0, 10) & "#"
-					Con.ExecuteSql(field3)
+					sqlCondition = sqlCondition & " WHERE TIMEDATE >= #" & Format(New Date(strYearMonth.Substring(0, 4), strYearMonth.Substring(5, 2), 1), "s").Substring(0, 10)
+					sqlCondition = sqlCondition & "# AND TIMEDATE < #" & Format(New Date(strYearMonth.Substring(0, 4), strYearMonth.Substring(5, 2), 1).AddMonths(1), "s").Substring(0, 10) & "#"
+					Con.ExecuteSql(sqlCondition)
 			End Select
 			Con.CommitTrans()
 			
@@ -297,18 +297,18 @@ Partial Public Class frmLog
 			' This walks the path saved before the ID filters consumed it, such as "A\B\C", one
 			' segment at a time. It reselects and expands each level that still exists after the
 			' refresh.
-			Do While (node2 <> "")
-				If InStr(node2, "\") > 0 Then
-					path2 = node2.Substring(0, InStr(node2, "\") - 1)
+			Do While (strOriginal <> "")
+				If InStr(strOriginal, "\") > 0 Then
+					strToken = strOriginal.Substring(0, InStr(strOriginal, "\") - 1)
 					' InStr is 1-based, so passing it as a 0-based start skips the backslash. For
 					' example, "A\B\C" becomes "B\C".
-					node2 = node2.Substring(InStr(node2, "\"))
+					strOriginal = strOriginal.Substring(InStr(strOriginal, "\"))
 				Else
-					path2 = node2
-					node2 = ""
+					strToken = strOriginal
+					strOriginal = ""
 				End If
 				
-				iRetCnt = g_ClsOther.GetTreeViewNodeIndex(treeNodeCollection, path2)
+				iRetCnt = g_ClsOther.GetTreeViewNodeIndex(treeNodeCollection, strToken)
 				' The segment was removed by the delete, so the list view no longer matches any
 				' node.
 				If iRetCnt < 0 Then

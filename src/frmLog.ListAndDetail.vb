@@ -225,17 +225,17 @@ Partial Public Class frmLog
             strItem = strTree.Substring(InStrRev(strTree, "\"))
         End If
         '****Get selected record values
-        Dim strSeqNo As Integer
+        Dim seqNo As Integer
         ' The ID column is the sequence number added last in RefreshHistoryList; only seven headers
         ' are created there, so this eighth value has no column of its own but is still read back
         ' here.
-        strSeqNo = lvwHistory.SelectedItems(0).SubItems(LVM_HISTORY_ID_COL).Text
+        seqNo = lvwHistory.SelectedItems(0).SubItems(LVM_HISTORY_ID_COL).Text
         Dim strSerialNo As String
         strSerialNo = lvwHistory.SelectedItems(0).SubItems(LVM_HISTORY_SERIAL_NO_COL).Text
-        Dim strTimeDate As Date
+        Dim timeDate As Date
         ' This parses the text written with Format "G", so the round trip depends on the same
         ' culture date format.
-        strTimeDate = lvwHistory.SelectedItems(0).SubItems(LVM_HISTORY_LOGDATE_COL).Text
+        timeDate = lvwHistory.SelectedItems(0).SubItems(LVM_HISTORY_LOGDATE_COL).Text
 
         Dim Conn As General.OleDbCon
 
@@ -254,7 +254,7 @@ Partial Public Class frmLog
             strSql &= " RESULT1, RESULT2, RESULT3, RESULT4, RESULT5, RESULT6,"
             strSql &= " STATIONID, USERID"
             strSql &= " FROM USB"
-            strSql = strSql & " WHERE SEQNO = " & strSeqNo
+            strSql = strSql & " WHERE SEQNO = " & seqNo
 
             '****Execute SQL and create DataReader
 

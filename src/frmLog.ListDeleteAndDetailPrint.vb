@@ -20,7 +20,7 @@ Partial Public Class frmLog
         Dim sqlCondition, parentPath, itemName As String
         Dim sTime As Date
         Dim cnn As OleDbCon = Nothing
-        Dim sDate As String
+        Dim sSerialNo As String
         Dim isListFromTree As Boolean
 
         sqlCondition = ""
@@ -32,7 +32,7 @@ Partial Public Class frmLog
                 ' When column 0 carries the String121 header, the list shows single logs; column 7
                 ' holds SEQNO and only that one log is deleted.
                 seqNo = lvwHistory.Items(m_lastSelectedIndex).SubItems(LVM_HISTORY_ID_COL).Text
-                sDate = lvwHistory.Items(m_lastSelectedIndex).SubItems(LVM_HISTORY_SERIAL_NO_COL).Text
+                sSerialNo = lvwHistory.Items(m_lastSelectedIndex).SubItems(LVM_HISTORY_SERIAL_NO_COL).Text
                 sTime = lvwHistory.Items(m_lastSelectedIndex).SubItems(LVM_HISTORY_LOGDATE_COL).Text
                 isListFromTree = True
             Else
@@ -46,29 +46,29 @@ Partial Public Class frmLog
             ' The image index of the chosen list item sets the delete scope: 0, 1 and 18 to 22 are
             ' device-type items, 4 is a date item, 7 and 8 are the calibration and bump-test
             ' items.
-            Dim strImageIndex As Short = lvwHistory.Items(m_lastSelectedIndex).ImageIndex
-            Dim strYear As String = ""
+            Dim itemImageIndex As Short = lvwHistory.Items(m_lastSelectedIndex).ImageIndex
+            Dim strYearMonth As String = ""
 
             If isListFromTree = False Then
                 'リストはツリーから設定
                 If (rdbType.Checked) Then
-                    If (strImageIndex = 4) Then
-                        strYear = lvwHistory.Items(m_lastSelectedIndex).Text
+                    If (itemImageIndex = 4) Then
+                        strYearMonth = lvwHistory.Items(m_lastSelectedIndex).Text
                     Else
                         ' Later read as year from characters 0 to 3 and month from 5 to 6, so this
                         ' text must start like "2024-03" (any single separator).
-                        strYear = Mid(parentPath, InStrRev(parentPath, "\") + 1)
+                        strYearMonth = Mid(parentPath, InStrRev(parentPath, "\") + 1)
                     End If
                 Else
                     If (InStr(parentPath, "\") > 0) Then
-                        strYear = Mid(parentPath, 1, InStrRev(parentPath, "\") - 1)
+                        strYearMonth = Mid(parentPath, 1, InStrRev(parentPath, "\") - 1)
                     Else
-                        strYear = parentPath
+                        strYearMonth = parentPath
                     End If
                 End If
 
                 '削除する単位を決める 
-                Select Case strImageIndex
+                Select Case itemImageIndex
                     ' If no case below matches, itemType stays 0, no DELETE runs and the empty
                     ' transaction is still committed.
                     Case 0, 1, 18, 19, 20, 21, 22
@@ -103,7 +103,7 @@ Partial Public Class frmLog
 
 
                 'SQL の Where部を作成
-                Dim bl As Boolean = True
+                Dim isPathLeft As Boolean = True
                 ' Each checked grouping consumes one leading segment of the tree path, in the
                 ' order serial, station, user, so this order must match the tree's nesting.
                 If (chkSerialNo.Checked) Then
@@ -132,10 +132,10 @@ Partial Public Class frmLog
                     Else
                         If parentPath = "" Then
                             ' The path is used up, so the station is the clicked list item itself;
-                            ' bl = False then skips the user condition, since that item sits at
-                            ' station level.
+                            ' isPathLeft = False then skips the user condition, since that item
+                            ' sits at station level.
                             sqlCondition &= " STATIONID = '" & lvwHistory.Items(m_lastSelectedIndex).Text.Replace("'", "''") & "'"
-                            bl = False
+                            isPathLeft = False
                         Else
                             sqlCondition &= " STATIONID = '" & parentPath.Replace("'", "''") & "'"
                             parentPath = ""
@@ -144,7 +144,7 @@ Partial Public Class frmLog
 
                 End If
 
-                If (chkUserID.Checked And bl = True) Then
+                If (chkUserID.Checked And isPathLeft = True) Then
                     If sqlCondition = "" Then
                         sqlCondition = "WHERE"
                     Else
@@ -216,7 +216,7 @@ Partial Public Class frmLog
 
                     Case 2
                         'キャリブレーション、バンプテスト 
-                        Select Case strImageIndex
+                        Select Case itemImageIndex
                             Case 7
                                 'キャリブレーション
                                 sqlCondition = "DELETE"
@@ -249,7 +249,7 @@ Partial Public Class frmLog
                                 ' AND < #2024-04-01#; for December AddMonths rolls to January 1 of
                                 ' the next year. Format "s" gives "2024-03-01T00:00:00", cut to
                                 ' the date part.
-                                sqlCondition = sqlCondition & " AND TIMEDATE >= #" & Format(New DateTime(CInt(strYear.Substring(0, 4)), CInt(strYear.Substring(5, 2)), 1), "s").Substring(0, 10) & "# AND TIMEDATE < #" & Format(New DateTime(CInt(strYear.Substring(0, 4)), CInt(strYear.Substring(5, 2)), 1).AddMonths(+1), "s").Substring(0, 10) & "#"
+                                sqlCondition = sqlCondition & " AND TIMEDATE >= #" & Format(New DateTime(CInt(strYearMonth.Substring(0, 4)), CInt(strYearMonth.Substring(5, 2)), 1), "s").Substring(0, 10) & "# AND TIMEDATE < #" & Format(New DateTime(CInt(strYearMonth.Substring(0, 4)), CInt(strYearMonth.Substring(5, 2)), 1).AddMonths(+1), "s").Substring(0, 10) & "#"
                                 cnn.ExecuteSql(sqlCondition)
 
                             Case 8
@@ -258,7 +258,7 @@ Partial Public Class frmLog
                                 sqlCondition &= " FROM USB"
                                 sqlCondition &= " WHERE SEQNO IN (" & seqNoCondition & ")"
                                 sqlCondition &= " AND trim(ITEM) = 'BUMP TEST'"
-                                sqlCondition = sqlCondition & " AND TIMEDATE >= #" & Format(New DateTime(CInt(strYear.Substring(0, 4)), CInt(strYear.Substring(5, 2)), 1), "s").Substring(0, 10) & "# AND TIMEDATE < #" & Format(New DateTime(CInt(strYear.Substring(0, 4)), CInt(strYear.Substring(5, 2)), 1).AddMonths(+1), "s").Substring(0, 10) & "#"
+                                sqlCondition = sqlCondition & " AND TIMEDATE >= #" & Format(New DateTime(CInt(strYearMonth.Substring(0, 4)), CInt(strYearMonth.Substring(5, 2)), 1), "s").Substring(0, 10) & "# AND TIMEDATE < #" & Format(New DateTime(CInt(strYearMonth.Substring(0, 4)), CInt(strYearMonth.Substring(5, 2)), 1).AddMonths(+1), "s").Substring(0, 10) & "#"
                                 cnn.ExecuteSql(sqlCondition)
 
                             Case Else  '//何もしない
@@ -266,14 +266,14 @@ Partial Public Class frmLog
 
                     Case 4
                         '全てのキャリブレーションログ&バンプテスト
-                        If strImageIndex = 7 Then
+                        If itemImageIndex = 7 Then
                             'すべてのキャリブレーション
                             sqlCondition = "DELETE"
                             sqlCondition &= " FROM USB"
                             sqlCondition &= " WHERE ITEM = 'CALIBRATION'"
                             cnn.ExecuteSql(sqlCondition)
 
-                        ElseIf strImageIndex = 8 Then
+                        ElseIf itemImageIndex = 8 Then
                             'すべてのバンプテスト
                             sqlCondition = "DELETE"
                             sqlCondition &= " FROM USB"
@@ -283,22 +283,22 @@ Partial Public Class frmLog
 
                     Case 5, 7
                         '全てのキャリブレーション or 全てのバンプテスト
-                        Dim strImageIndexFromNodeChild As Short
+                        Dim kindImageIndex As Short
                         ' For itemType 5 the kind comes from the selected node, for 7 from the
                         ' clicked list item.
                         If itemType = 5 Then
-                            strImageIndexFromNodeChild = tn.ImageIndex
+                            kindImageIndex = tn.ImageIndex
                         Else
-                            strImageIndexFromNodeChild = strImageIndex
+                            kindImageIndex = itemImageIndex
                         End If
 
-                        Select Case strImageIndexFromNodeChild
+                        Select Case kindImageIndex
                             Case 7
                                 '年のキャリブレーション
                                 sqlCondition = "DELETE"
                                 sqlCondition &= " FROM USB"
                                 sqlCondition &= " WHERE ITEM = 'CALIBRATION'"
-                                sqlCondition = sqlCondition & " AND TIMEDATE >= #" & Format(New DateTime(CInt(strYear.Substring(0, 4)), CInt(strYear.Substring(5, 2)), 1), "s").Substring(0, 10) & "# AND TIMEDATE < #" & Format(New DateTime(CInt(strYear.Substring(0, 4)), CInt(strYear.Substring(5, 2)), 1).AddMonths(+1), "s").Substring(0, 10) & "#"
+                                sqlCondition = sqlCondition & " AND TIMEDATE >= #" & Format(New DateTime(CInt(strYearMonth.Substring(0, 4)), CInt(strYearMonth.Substring(5, 2)), 1), "s").Substring(0, 10) & "# AND TIMEDATE < #" & Format(New DateTime(CInt(strYearMonth.Substring(0, 4)), CInt(strYearMonth.Substring(5, 2)), 1).AddMonths(+1), "s").Substring(0, 10) & "#"
                                 cnn.ExecuteSql(sqlCondition)
 
                             Case 8
@@ -306,7 +306,7 @@ Partial Public Class frmLog
                                 sqlCondition = "DELETE"
                                 sqlCondition &= " FROM USB"
                                 sqlCondition &= " WHERE trim(ITEM) = 'BUMP TEST'"
-                                sqlCondition = sqlCondition & " AND TIMEDATE >= #" & Format(New DateTime(CInt(strYear.Substring(0, 4)), CInt(strYear.Substring(5, 2)), 1), "s").Substring(0, 10) & "# AND TIMEDATE < #" & Format(New DateTime(CInt(strYear.Substring(0, 4)), CInt(strYear.Substring(5, 2)), 1).AddMonths(+1), "s").Substring(0, 10) & "#"
+                                sqlCondition = sqlCondition & " AND TIMEDATE >= #" & Format(New DateTime(CInt(strYearMonth.Substring(0, 4)), CInt(strYearMonth.Substring(5, 2)), 1), "s").Substring(0, 10) & "# AND TIMEDATE < #" & Format(New DateTime(CInt(strYearMonth.Substring(0, 4)), CInt(strYearMonth.Substring(5, 2)), 1).AddMonths(+1), "s").Substring(0, 10) & "#"
                                 cnn.ExecuteSql(sqlCondition)
 
                             Case Else  '//何もしない
@@ -317,7 +317,7 @@ Partial Public Class frmLog
                         sqlCondition = "DELETE"
                         sqlCondition &= " FROM USB"
                         ' Deletes every log of that month, whatever its kind or grouping.
-                        sqlCondition = sqlCondition & " WHERE TIMEDATE >= #" & Format(New DateTime(CInt(strYear.Substring(0, 4)), CInt(strYear.Substring(5, 2)), 1), "s").Substring(0, 10) & "# AND TIMEDATE < #" & Format(New DateTime(CInt(strYear.Substring(0, 4)), CInt(strYear.Substring(5, 2)), 1).AddMonths(+1), "s").Substring(0, 10) & "#"
+                        sqlCondition = sqlCondition & " WHERE TIMEDATE >= #" & Format(New DateTime(CInt(strYearMonth.Substring(0, 4)), CInt(strYearMonth.Substring(5, 2)), 1), "s").Substring(0, 10) & "# AND TIMEDATE < #" & Format(New DateTime(CInt(strYearMonth.Substring(0, 4)), CInt(strYearMonth.Substring(5, 2)), 1).AddMonths(+1), "s").Substring(0, 10) & "#"
                         cnn.ExecuteSql(sqlCondition)
 
 
@@ -480,10 +480,10 @@ Partial Public Class frmLog
                 printerName = ""
             End If
 
-            Dim sr As IO.MemoryStream
-            sr = MakeLogStream(",")
+            Dim ms As IO.MemoryStream
+            ms = MakeLogStream(",")
 
-            m_SRforPrint = New IO.StreamReader(sr)
+            m_SRforPrint = New IO.StreamReader(ms)
 
             Dim pd As New PrintDocument
             If printerName <> "" Then pd.PrinterSettings.PrinterName = printerName
@@ -524,10 +524,10 @@ Partial Public Class frmLog
 
         Dim lvwS As ListViewItem
         Dim clmH As ColumnHeader
-        Dim sr As New System.IO.MemoryStream
+        Dim ms As New System.IO.MemoryStream
         ' The writer is flushed but never closed, since closing it would also close the
         ' MemoryStream handed back to the caller.
-        Dim sw As New System.IO.StreamWriter(sr)
+        Dim sw As New System.IO.StreamWriter(ms)
         Dim str, rep As String
 
         If m_LogType = "CALIBRATION" Then
@@ -590,9 +590,9 @@ Partial Public Class frmLog
 
         sw.Flush()
         ' Rewound so the reader starts at the title line.
-        sr.Seek(0, IO.SeekOrigin.Begin)
+        ms.Seek(0, IO.SeekOrigin.Begin)
 
-        MakeLogStream = sr
+        MakeLogStream = ms
 
     End Function
 
@@ -606,7 +606,7 @@ Partial Public Class frmLog
         Dim strFormat As New StringFormat
         Dim strFormatRt As New StringFormat
         Dim txtBuf, strDate As String
-        Dim yPos As Integer
+        Dim lineHeight As Integer
 
         strFormat.Alignment = StringAlignment.Near
         strFormatRt.Alignment = StringAlignment.Far
@@ -618,16 +618,16 @@ Partial Public Class frmLog
 
 
         ' Line pitch is the detail font height plus 2 units; every row's y is Top + LineCount *
-        ' yPos.
-        yPos = printFont_D.GetHeight(e.Graphics) + 2
+        ' lineHeight.
+        lineHeight = printFont_D.GetHeight(e.Graphics) + 2
 
         ' The first stream line is the title; later lines are left for DrawReportHeader.
         txtBuf = m_SRforPrint.ReadLine
         strDate = Format(Now, "G")         'Set Date
 
-        e.Graphics.DrawString(txtBuf, printFont_Hader, mybrush, e.MarginBounds.Left, e.MarginBounds.Top + (LineCount * yPos), strFormat)
+        e.Graphics.DrawString(txtBuf, printFont_Hader, mybrush, e.MarginBounds.Left, e.MarginBounds.Top + (LineCount * lineHeight), strFormat)
         ' The print time is right-aligned to the right margin on the same line as the title.
-        e.Graphics.DrawString(strDate, printFont_H, mybrush, e.MarginBounds.Right, e.MarginBounds.Top + (LineCount * yPos), strFormatRt)
+        e.Graphics.DrawString(strDate, printFont_H, mybrush, e.MarginBounds.Right, e.MarginBounds.Top + (LineCount * lineHeight), strFormatRt)
 
         ' Leaves a gap of four line pitches between the title and the report header.
         LineCount = LineCount + 4
@@ -647,7 +647,7 @@ Partial Public Class frmLog
         Dim printFont_D As New Font(SystemInformation.MenuFont.Name, 11, FontStyle.Regular)
         Dim mybrush As New SolidBrush(Color.Black)
         Dim pn As New Pen(Color.Black, 1)
-        Dim yPos As Integer = printFont_D.GetHeight(e.Graphics) + 2
+        Dim lineHeight As Integer = printFont_D.GetHeight(e.Graphics) + 2
         Dim nFldWidth As Integer = e.MarginBounds.Width / 7
         Dim nRow As Integer = 0
         Dim nYPos, idx As Integer
@@ -657,11 +657,11 @@ Partial Public Class frmLog
 
         Do Until sLine Is Nothing
             fields = Split(sLine, ",")
-            nYPos = e.MarginBounds.Top + (LineCount * yPos)
+            nYPos = e.MarginBounds.Top + (LineCount * lineHeight)
             ' Row 0 is the Item/Value heading, row 5 the gas table's column header.
             If nRow = 0 Or nRow = 5 Then
                 fnt = printFont_H
-                e.Graphics.DrawLine(pn, e.MarginBounds.Left, nYPos + yPos, e.MarginBounds.Right, nYPos + yPos)
+                e.Graphics.DrawLine(pn, e.MarginBounds.Left, nYPos + lineHeight, e.MarginBounds.Right, nYPos + lineHeight)
             Else
                 fnt = printFont_D
             End If

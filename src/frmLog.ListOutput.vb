@@ -368,7 +368,7 @@ Partial Public Class frmLog
         ' connection opens.
         Dim SelectedNodePath As String = tvwHistory.SelectedNode.FullPath
         Try
-            Dim CalipationTestSpan As String = ""
+            Dim strSql As String = ""
             Dim HistoryCondition As String = ""
 
             con = New OleDbCon(g_LogDataLocation, MDB_PASSWORD, SQL_RETRY_INTERVAL, SQL_RETRY_TIMES)
@@ -404,35 +404,35 @@ Partial Public Class frmLog
             End If
 
             'Item
-            CalipationTestSpan = "SELECT"
-            CalipationTestSpan = CalipationTestSpan & " SERIALNO, MODEL, TIMEDATE, JUDGE,"
-            CalipationTestSpan = CalipationTestSpan & " GASNAME1, CONCENTRATION1, BUMP_BEFORE1, RESULT1,"
-            CalipationTestSpan = CalipationTestSpan & " GASNAME2, CONCENTRATION2, BUMP_BEFORE2, RESULT2,"
-            CalipationTestSpan = CalipationTestSpan & " GASNAME3, CONCENTRATION3, BUMP_BEFORE3, RESULT3,"
-            CalipationTestSpan = CalipationTestSpan & " GASNAME4, CONCENTRATION4, BUMP_BEFORE4, RESULT4,"
-            CalipationTestSpan = CalipationTestSpan & " GASNAME5, CONCENTRATION5, BUMP_BEFORE5, RESULT5,"
-            CalipationTestSpan = CalipationTestSpan & " GASNAME6, CONCENTRATION6, BUMP_BEFORE6, RESULT6,"
-            CalipationTestSpan = CalipationTestSpan & " STATIONID, USERID"
-            CalipationTestSpan = CalipationTestSpan & " FROM USB"
-            CalipationTestSpan = CalipationTestSpan & " WHERE ITEM = '" & Replace(item, "'", "''") & "'"
+            strSql = "SELECT"
+            strSql = strSql & " SERIALNO, MODEL, TIMEDATE, JUDGE,"
+            strSql = strSql & " GASNAME1, CONCENTRATION1, BUMP_BEFORE1, RESULT1,"
+            strSql = strSql & " GASNAME2, CONCENTRATION2, BUMP_BEFORE2, RESULT2,"
+            strSql = strSql & " GASNAME3, CONCENTRATION3, BUMP_BEFORE3, RESULT3,"
+            strSql = strSql & " GASNAME4, CONCENTRATION4, BUMP_BEFORE4, RESULT4,"
+            strSql = strSql & " GASNAME5, CONCENTRATION5, BUMP_BEFORE5, RESULT5,"
+            strSql = strSql & " GASNAME6, CONCENTRATION6, BUMP_BEFORE6, RESULT6,"
+            strSql = strSql & " STATIONID, USERID"
+            strSql = strSql & " FROM USB"
+            strSql = strSql & " WHERE ITEM = '" & Replace(item, "'", "''") & "'"
 
             ' dateGroup holds a four-digit year, one separator character, then a two-digit month.
             ' The filter covers the half-open range from the 1st of that month up to the 1st of
             ' the next. AddMonths rolls December into January of the following year.
             If dateGroup <> "" Then
-                CalipationTestSpan = CalipationTestSpan & " AND TIMEDATE >= #" & _
+                strSql = strSql & " AND TIMEDATE >= #" & _
                     Format(New Date(CInt(dateGroup.Substring(0, 4)), CInt(dateGroup.Substring(5, 2)), 1), "s").Substring(0, 10) & _
                     "# AND TIMEDATE < #" & _
                     Format(New Date(CInt(dateGroup.Substring(0, 4)), CInt(dateGroup.Substring(5, 2)), 1).AddMonths(1), "s").Substring(0, 10) & _
                     "#"
             End If
             If HistoryCondition <> "" Then
-                CalipationTestSpan = CalipationTestSpan & HistoryCondition
+                strSql = strSql & HistoryCondition
             End If
-            CalipationTestSpan = CalipationTestSpan & " ORDER BY SERIALNO, TIMEDATE"
+            strSql = strSql & " ORDER BY SERIALNO, TIMEDATE"
             ' Reader columns: 0 serial, 1 model, 2 time, 3 judge, 4 to 27 six gases of four fields
             ' each (name, concentration, bump before, result), 28 station, 29 user.
-            Dim rd As OleDb.OleDbDataReader = con.SelectSql(CalipationTestSpan)
+            Dim rd As OleDb.OleDbDataReader = con.SelectSql(strSql)
 
             Dim str As String, lvitem As ListViewItem
             Dim lvw As ListView

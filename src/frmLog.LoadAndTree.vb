@@ -139,7 +139,7 @@ Partial Public Class frmLog
             Dim TargetNode As TreeNode
             Dim RootNode As TreeNode
             Dim sCaption As String
-            Dim rdc As Integer
+            Dim nodeIndex As Integer
 
 
             Dim strSQL As String = ""
@@ -189,9 +189,9 @@ Partial Public Class frmLog
 
             Dim iCol As Integer
             Dim strFldName As String
-            Dim iNoModel As Integer
+            Dim idxModel As Integer
             ' issue 12608
-            iNoModel = oRs.GetOrdinal("MODEL")
+            idxModel = oRs.GetOrdinal("MODEL")
 
 
             ' Each row starts again at the top of the tree and walks down one level per non-MODEL
@@ -211,13 +211,13 @@ Partial Public Class frmLog
                         Else
                             sCaption = oRs.GetValue(iCol)
                             If RootNode Is Nothing Then
-                                rdc = g_ClsOther.GetTreeViewNodeIndex(tvwHistory.Nodes, sCaption)
+                                nodeIndex = g_ClsOther.GetTreeViewNodeIndex(tvwHistory.Nodes, sCaption)
                             Else
-                                rdc = g_ClsOther.GetTreeViewNodeIndex(RootNode.Nodes, sCaption)
+                                nodeIndex = g_ClsOther.GetTreeViewNodeIndex(RootNode.Nodes, sCaption)
                             End If
                             ' GetTreeViewNodeIndex returns -1 when no node at this level has the
                             ' caption.
-                            If rdc = -1 Then 'not found
+                            If nodeIndex = -1 Then 'not found
                                 If RootNode Is Nothing Then
                                     TargetNode = tvwHistory.Nodes.Add(sCaption)
                                 Else
@@ -236,7 +236,7 @@ Partial Public Class frmLog
                                         ' A model not listed here gets none of the device indices,
                                         ' so selecting its serial node leaves the report button
                                         ' disabled.
-                                        Select Case Trim(oRs.GetValue(iNoModel))
+                                        Select Case Trim(oRs.GetValue(idxModel))
                                             Case "GX-2001"
                                                 TargetNode.ImageIndex = 0
                                             Case "GX-2003"
@@ -265,9 +265,9 @@ Partial Public Class frmLog
 
                             Else 'found
                                 If RootNode Is Nothing Then
-                                    TargetNode = tvwHistory.Nodes.Item(rdc)
+                                    TargetNode = tvwHistory.Nodes.Item(nodeIndex)
                                 Else
-                                    TargetNode = RootNode.Nodes.Item(rdc)
+                                    TargetNode = RootNode.Nodes.Item(nodeIndex)
                                 End If
                             End If
                             RootNode = TargetNode

@@ -216,12 +216,12 @@ Partial Public Class frmLog
             Dim fontCalTest As Font = m_fntCalTest
             Dim strTmp As String
 
-            Dim FORMAT0 As StringFormat = New StringFormat  'Near
-            FORMAT0.Alignment = StringAlignment.Near
-            Dim FORMAT2 As StringFormat = New StringFormat  'Far
-            FORMAT2.Alignment = StringAlignment.Far
-            Dim FORMAT1 As StringFormat = New StringFormat  'Center
-            FORMAT1.Alignment = StringAlignment.Center
+            Dim sfLeft As StringFormat = New StringFormat  'Near
+            sfLeft.Alignment = StringAlignment.Near
+            Dim sfRight As StringFormat = New StringFormat  'Far
+            sfRight.Alignment = StringAlignment.Far
+            Dim sfCenter As StringFormat = New StringFormat  'Center
+            sfCenter.Alignment = StringAlignment.Center
 
             Dim LineHeight As Integer
             Dim MaxLines As Integer
@@ -296,17 +296,17 @@ Partial Public Class frmLog
             Dim intTop As Integer
             intTop = e.MarginBounds.Top + (RowCount * LineHeight)
             e.Graphics.DrawString(m_HeaderTitle, fontHeader, _
-                    sblBrush, e.MarginBounds.Left, intTop, FORMAT0)
+                    sblBrush, e.MarginBounds.Left, intTop, sfLeft)
             '時刻を印刷
             e.Graphics.DrawString(m_HeaderDateTime, fontTitle, _
-                    sblBrush, e.MarginBounds.Right, intTop, FORMAT2)
+                    sblBrush, e.MarginBounds.Right, intTop, sfRight)
 
             RowCount = RowCount + 1
 
             'ページ番号を印刷
             intTop = e.MarginBounds.Top + (RowCount * LineHeight)
             e.Graphics.DrawString(CStr(m_CountPage) & " / " & CStr(m_TotalPage), fontTitle, _
-                   sblBrush, e.MarginBounds.Right, intTop, FORMAT2)
+                   sblBrush, e.MarginBounds.Right, intTop, sfRight)
 
             ' Leaves one blank row, so data begins at row 3.
             RowCount = RowCount + 2
@@ -408,12 +408,12 @@ Partial Public Class frmLog
         Dim lHeight As Single
         Dim LineHeight As Integer = fntTest.GetHeight(e.Graphics) + 2
 
-        Dim FORMAT0 As StringFormat = New StringFormat  'Near
-        FORMAT0.Alignment = StringAlignment.Near
-        Dim FORMAT2 As StringFormat = New StringFormat  'Far
-        FORMAT2.Alignment = StringAlignment.Far
-        Dim FORMAT1 As StringFormat = New StringFormat  'Center
-        FORMAT1.Alignment = StringAlignment.Center
+        Dim sfLeft As StringFormat = New StringFormat  'Near
+        sfLeft.Alignment = StringAlignment.Near
+        Dim sfRight As StringFormat = New StringFormat  'Far
+        sfRight.Alignment = StringAlignment.Far
+        Dim sfCenter As StringFormat = New StringFormat  'Center
+        sfCenter.Alignment = StringAlignment.Center
         'e.MarginBoundsを小さい文字にして計算する
         cnt_r = cnt_r + 1
 
@@ -422,7 +422,7 @@ Partial Public Class frmLog
         Dim intWrite As Integer
         Dim retString As String
         intTop = e.MarginBounds.Top + (cnt_r * LineHeight)
-        e.Graphics.DrawString(TyepStr, fntTest, sblBrush, e.MarginBounds.Left, intTop, FORMAT0)
+        e.Graphics.DrawString(TyepStr, fntTest, sblBrush, e.MarginBounds.Left, intTop, sfLeft)
 
         lHeight = 0
 
@@ -452,7 +452,7 @@ Partial Public Class frmLog
                 e.Graphics.DrawString(m_PrintAttr(cnt_c - 1).ColumnName, fntTest, _
                          sblBrush, e.MarginBounds.Left + intWrite + _
                          (m_PrintAttr(cnt_c - 1).Width + m_PrintAttr(cnt_c).Width + ofs * 2) / 2, _
-                         intTop, FORMAT1)
+                         intTop, sfCenter)
                 ' From here on, the remaining column names use the 3.75 pt font, shifted down by
                 ' half its height.
                 fntTest = fntCal
