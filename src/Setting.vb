@@ -35,10 +35,10 @@ Public Class Setting
         m_Font = New System.Drawing.Font(strFontName, fltFontSize)
         m_Printer = objIniFile.ReadValueFromIniFile("DisplaySetting", "Printer", "", m_IniFileName)
         If (m_Printer = "") Then
-            Dim more_Printer As System.Drawing.Printing.PrintDocument
-            more_Printer = New System.Drawing.Printing.PrintDocument
-            m_Printer = more_Printer.PrinterSettings.PrinterName
-            more_Printer = Nothing
+            Dim printDoc As System.Drawing.Printing.PrintDocument
+            printDoc = New System.Drawing.Printing.PrintDocument
+            m_Printer = printDoc.PrinterSettings.PrinterName
+            printDoc = Nothing
         End If
         m_frmLog_chkSerialNo = CBool(objIniFile.ReadValueFromIniFile("CurrentSetting", "SerialNo", "False", m_IniFileName))
         m_frmLog_chkStationID = CBool(objIniFile.ReadValueFromIniFile("CurrentSetting", "StationID", "False", m_IniFileName))

@@ -2,13 +2,13 @@ Public Class frmChangePassword
     ''' <summary>
     ''' Holds the first entry of the new password until the confirmation entry is compared with it.
     ''' </summary>
-    Dim oldpass As String
+    Dim newPass As String
 
     Public Sub New()
         InitializeComponent()
     End Sub
 
-    Private Sub frmLogin_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmChangePassword_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         Me.Font = g_Setting.Font
         Me.lblMes.Text = g_ClsAppMessage.GetMessage("Message706")
@@ -47,7 +47,7 @@ Public Class frmChangePassword
             Case g_ClsAppMessage.GetMessage("Message703")
                 If Len(Me.txtPassword.Text) <> 0 Then
                     Me.lblMes.Text = g_ClsAppMessage.GetMessage("Message709")
-                    oldpass = Me.txtPassword.Text
+                    newPass = Me.txtPassword.Text
                     Me.txtPassword.Text = ""
                     Me.btnChange.Text = g_ClsAppMessage.GetMessage("Message704")
                     Me.txtPassword.Focus()
@@ -58,7 +58,7 @@ Public Class frmChangePassword
             Case g_ClsAppMessage.GetMessage("Message704")
                 ' Only reached after step Message703 rejected an empty entry, so an empty
                 ' confirmation cannot match.
-                If Me.txtPassword.Text = oldpass Then
+                If Me.txtPassword.Text = newPass Then
                     g_Setting.Password = Me.txtPassword.Text
                     ' Setting DialogResult closes a modal dialog, so OK reaches the caller only
                     ' after the password is saved.

@@ -151,7 +151,7 @@ ErrHandle:
     Private Sub ReadLog(ByVal Drv As String, ByVal FileName As String)
         Dim nGasCount As Short
         Dim strCode As String = ""
-        Dim strSampleNo As String = ""
+        Dim strSerialNo As String = ""
         Dim strUserID As String = ""
         Dim TestTime As String = ""
         Dim Item As String = ""
@@ -161,26 +161,26 @@ ErrHandle:
         Dim rs As String = ""
         Dim strResult As String = ""
         Dim Station As String = ""
-        Dim SeqNo As String = ""
+        Dim SerialSM As String = ""
         Dim ArrResult() As String = Nothing
 
         ' The eleven characters after the seven-character model prefix, stored as SERIALSM.
-        SeqNo = Mid(FileName, 8, 11)
+        SerialSM = Mid(FileName, 8, 11)
 
         On Error GoTo ErrHandle
-        Dim bLoop As Boolean = False
+        Dim isFileOpen As Boolean = False
         Dim sr As System.IO.StreamReader
         ' A missing file is skipped without notice.
         If Dir(Drv & FileName, FileAttribute.Normal) <> "" Then
             sr = New System.IO.StreamReader(Drv & FileName, System.Text.Encoding.Default)
 
-            bLoop = True
-            Dim os As String
-            os = sr.ReadLine
+            isFileOpen = True
+            Dim strLine As String
+            strLine = sr.ReadLine
 
             Dim words() As String
-            Do While Not os Is Nothing
-                words = Split(os, vbTab)
+            Do While Not strLine Is Nothing
+                words = Split(strLine, vbTab)
                 ' Lines are tab-separated with the label in the first field; matching is on that
                 ' exact space-padded text, colon included.
                 If words.Length > 1 Then
@@ -190,7 +190,7 @@ ErrHandle:
                             ' A new MODEL line resets the count so padding is decided per record.
                             nGasCount = 0
                         Case "SERIAL NO    :"
-                            strSampleNo = words(1)
+                            strSerialNo = words(1)
                         Case "STATION ID   :"
                             Station = words(1)
                         Case "USER ID      :"
@@ -210,15 +210,15 @@ ErrHandle:
                             nGasCount = words.Length
                             ' Keeps everything after the first tab, so GasName holds one
                             ' tab-separated entry per gas.
-                            GasName = Mid$(os, InStr(os, vbTab) + 1)
+                            GasName = Mid$(strLine, InStr(strLine, vbTab) + 1)
                         Case "TEST GAS     :"
                             ' Display copies show "---" for missing readings; words still holds
                             ' the raw "*****".
-                            os = Replace(os, "*****", "---")
-                            TestGas = Mid$(os, InStr(os, vbTab) + 1)
+                            strLine = Replace(strLine, "*****", "---")
+                            TestGas = Mid$(strLine, InStr(strLine, vbTab) + 1)
                         Case "TEST RESULT  :", "PRE CAL      :"
-                            os = Replace(os, "*****", "---")
-                            ShowResult = Mid$(os, InStr(os, vbTab) + 1)
+                            strLine = Replace(strLine, "*****", "---")
+                            ShowResult = Mid$(strLine, InStr(strLine, vbTab) + 1)
                             ReDim ArrResult(words.Length - 1)
                             Dim i As Integer
                             For i = 1 To words.Length - 1
@@ -260,10 +260,10 @@ ErrHandle:
                             Else
                                 rs = ""
                             End If
-                            os = Replace(os, "****", "---")
+                            strLine = Replace(strLine, "****", "---")
                             ' strResult is then replaced by the line's own fields; the
                             ' FAIL-translated list only decides rs.
-                            strResult = Mid(os, InStr(os, vbTab) + 1)
+                            strResult = Mid(strLine, InStr(strLine, vbTab) + 1)
                     End Select
                 Else
                     ' A line with no tab ends a record. nGasCount is the field count of the GAS
@@ -303,9 +303,9 @@ ErrHandle:
                     ' rs stays set after an insert, so each later line without a tab passes the
                     ' same record again; InsertData only inserts when its lookup on serial number,
                     ' test time and item returns 0.
-                    If rs <> "" Then InsertData(strCode, strSampleNo, Station, strUserID, TestTime, Item, GasName, TestGas, ShowResult, strResult, SeqNo, rs)
+                    If rs <> "" Then InsertData(strCode, strSerialNo, Station, strUserID, TestTime, Item, GasName, TestGas, ShowResult, strResult, SerialSM, rs)
                 End If
-                os = sr.ReadLine
+                strLine = sr.ReadLine
             Loop
 
             sr.Close()
@@ -314,7 +314,7 @@ ErrHandle:
 ErrHandle:
         ' sr exists only once the file was opened. Rows already inserted stay, since each
         ' InsertData commits on its own.
-        If bLoop = True Then
+        If isFileOpen = True Then
             sr.Close()
         End If
     End Sub

@@ -127,15 +127,15 @@ Public Class Other
     ''' Zero or negative input gives an empty string. Example: 6 gives 3 r0, 1 r1, 0 r1, so "110".
     ''' Int() floors the halved value, so 5 / 2 = 2.5 becomes 2.
     ''' </summary>
-    Public Function Dec2Bin(ByVal hexNum As Integer) As String
+    Public Function Dec2Bin(ByVal decNum As Integer) As String
         Dim str As String = ""
-        Do Until hexNum <= 0
-            If hexNum Mod 2 = 0 Then
+        Do Until decNum <= 0
+            If decNum Mod 2 = 0 Then
                 str = "0" & str
             Else
                 str = "1" & str
             End If
-            hexNum = CInt(Int(hexNum / 2))
+            decNum = CInt(Int(decNum / 2))
         Loop
         Return str
     End Function
