@@ -1,4 +1,4 @@
-''' <summary>Jobs 14 and 15: Delete from the tree and Delete from the list, behind the password.</summary>
+''' <summary>Delete from the tree and Delete from the list, behind the password.</summary>
 Public Class DeleteTests
     Private Const Password As String = "ABCDE"
 

@@ -1,4 +1,4 @@
-''' <summary>Job 3, Import (btnImport_Click, frmRead, ReadLog, InsertData).</summary>
+''' <summary>Import (btnImport_Click, frmRead, ReadLog, InsertData).</summary>
 Public Class ImportTests
 
     ''' <summary>Writes a folder with two log files of known names and two others.</summary>

@@ -1,4 +1,4 @@
-''' <summary>Job 2, Main window (frmLog_Load, initialView), and the message resources.</summary>
+''' <summary>Main window (frmLog_Load, initialView), and the message resources.</summary>
 Public Class MainWindowTests
 
     <Fact>

@@ -1,7 +1,7 @@
 Imports System.Threading
 
 ''' <summary>
-''' Jobs 8 to 13: Save as CSV, Copy, Print the list, Report, Print the detail and Print settings.
+''' Save as CSV, Copy, Print the list, Report, Print the detail and Print settings.
 ''' The prints go to the CUPS-PDF printer, which writes each job as a PDF into ~/PDF.
 ''' </summary>
 Public Class OutputTests

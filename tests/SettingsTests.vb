@@ -1,4 +1,4 @@
-''' <summary>Jobs 16, 18 and 19: Change the password, Compact and Exit.</summary>
+''' <summary>Change the password, Compact and Exit.</summary>
 Public Class SettingsTests
     Private ReadOnly Ini As String = Path.Combine(Program.Folder, "SMUSBVIEW.ini")
 

@@ -1,4 +1,4 @@
-''' <summary>Job 1, Start (mdlSMUSBVIEW.Main).</summary>
+''' <summary>Start (mdlSMUSBVIEW.Main).</summary>
 Public Class StartTests
     Private ReadOnly Ini As String = Path.Combine(Program.Folder, "SMUSBVIEW.ini")
     Private ReadOnly LogFile As String = Path.Combine(Program.Folder, "log", "SMUSBVIEW.log")

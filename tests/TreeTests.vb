@@ -1,5 +1,5 @@
 ''' <summary>
-''' Jobs 4, 5, 6, 7 and 17: Grouping, Browse, Record detail, Sort and Refresh (F5).
+''' Grouping, Browse, Record detail, Sort and Refresh (F5).
 ''' </summary>
 Public Class TreeTests
     Private ReadOnly Ini As String = Path.Combine(Program.Folder, "SMUSBVIEW.ini")
