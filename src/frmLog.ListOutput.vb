@@ -370,6 +370,7 @@ Partial Public Class frmLog
         Try
             Dim strSql As String = ""
             Dim HistoryCondition As String = ""
+            Dim isPathLeft As Boolean = True
 
             con = New OleDbCon(g_LogDataLocation, MDB_PASSWORD, SQL_RETRY_INTERVAL, SQL_RETRY_TIMES)
             ' Tree path segments are consumed in the fixed order serial, station, user, counting
@@ -379,21 +380,24 @@ Partial Public Class frmLog
                 If InStr(SelectedNodePath, "\") = 0 Then
                     HistoryCondition = HistoryCondition & " AND " & "SERIALNO = '" & Replace(SelectedNodePath.Substring(0), "'", "''") & "'"
                     SelectedNodePath = ""
+                    ' The path has run out, so any later ID filters add no condition.
+                    isPathLeft = False
                 Else
                     HistoryCondition = HistoryCondition & " AND " & "SERIALNO = '" & Replace(SelectedNodePath.Substring(0, InStr(SelectedNodePath, "\") - 1), "'", "''") & "'"
                     SelectedNodePath = Mid(SelectedNodePath, InStr(SelectedNodePath, "\") + 1)
                 End If
             End If
-            If chkStationID.Checked = True Then
+            If chkStationID.Checked = True And isPathLeft Then
                 If InStr(SelectedNodePath, "\") = 0 Then
                     HistoryCondition = HistoryCondition & " AND " & "STATIONID = '" & Replace(SelectedNodePath.Substring(0), "'", "''") & "'"
                     SelectedNodePath = ""
+                    isPathLeft = False
                 Else
                     HistoryCondition = HistoryCondition & " AND " & "STATIONID = '" & Replace(SelectedNodePath.Substring(0, InStr(SelectedNodePath, "\") - 1), "'", "''") & "'"
                     SelectedNodePath = Mid(SelectedNodePath, InStr(SelectedNodePath, "\") + 1)
                 End If
             End If
-            If chkUserID.Checked = True Then
+            If chkUserID.Checked = True And isPathLeft Then
                 If InStr(SelectedNodePath, "\") = 0 Then
                     HistoryCondition = HistoryCondition & " AND " & "USERID = '" & Replace(SelectedNodePath.Substring(0), "'", "''") & "'"
                     SelectedNodePath = ""

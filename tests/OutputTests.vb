@@ -102,8 +102,12 @@ Public Class OutputTests
                 f.tvwHistory.SelectedNode = Node(f, "S1\BUMP TEST\2020/05")
                 enabled.Add(f.btnReport.Enabled)
                 f.btnReport.PerformClick()
-            End Sub, Accept(), Accept())
-        Dim reports As String() = Printed(before, 2)
+                ' With Station ID ticked as well, the device node's path holds the serial alone.
+                f.chkStationID.Checked = True
+                f.tvwHistory.SelectedNode = Node(f, "S1")
+                f.btnReport.PerformClick()
+            End Sub, Accept(), Accept(), Accept())
+        Dim reports As String() = Printed(before, 3)
         Assert.Equal({True, True}, enabled.ToArray())
         For Each part As String In {"Bump Test & Calibration Report", "Calibration", "Pre Cal", "Bump Test", "Test Result", "Test Gas", "GAS1", "05/20/2020 11:00:00", "PASS & FAIL", "49.0*"}
             Assert.Contains(part, reports(0))
@@ -111,6 +115,9 @@ Public Class OutputTests
         Assert.Contains("1/1", reports(0).Replace(" ", ""))
         Assert.Contains("Test Result", reports(1))
         Assert.DoesNotContain("Pre Cal", reports(1))
+        For Each part As String In {"Pre Cal", "Test Result", "05/20/2020 11:00:00"}
+            Assert.Contains(part, reports(2))
+        Next
     End Sub
 
     <Fact>
